@@ -1,0 +1,15 @@
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
+
+namespace MileRix.My
+{
+	[global::System.CodeDom.Compiler.GeneratedCodeAttribute("MyTemplate", "8.0.0.0")]
+	[global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Never)]
+	internal class MyApplication : Microsoft.VisualBasic.ApplicationServices.ConsoleApplicationBase
+	{
+		
+		public MyApplication()
+		{
+		}
+	}
+}

@@ -1,0 +1,152 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmAvisoError
+    Inherits System.Windows.Forms.Form
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
+    'Se puede modificar usando el Diseñador de Windows Forms.  
+    'No lo modifique con el editor de código.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.txtCaption = New System.Windows.Forms.TextBox
+        Me.lblAviso = New System.Windows.Forms.Label
+        Me.Laser = New velrara.datacapture.Laser
+        Me.lblAvisoError = New System.Windows.Forms.Label
+        Me.lblEan = New System.Windows.Forms.Label
+        Me.lblDescripcion = New System.Windows.Forms.Label
+        Me.cmdCerrar = New System.Windows.Forms.Button
+        Me.lblCambiar = New System.Windows.Forms.Label
+        Me.cmdAceptar = New System.Windows.Forms.Button
+        Me.SuspendLayout()
+        '
+        'txtCaption
+        '
+        Me.txtCaption.BackColor = System.Drawing.SystemColors.Desktop
+        Me.txtCaption.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.txtCaption.ForeColor = System.Drawing.Color.White
+        Me.txtCaption.Location = New System.Drawing.Point(0, 0)
+        Me.txtCaption.Name = "txtCaption"
+        Me.txtCaption.Size = New System.Drawing.Size(240, 22)
+        Me.txtCaption.TabIndex = 1
+        Me.txtCaption.TabStop = False
+        Me.txtCaption.Text = "Aviso"
+        '
+        'lblAviso
+        '
+        Me.lblAviso.Font = New System.Drawing.Font("Tahoma", 10.75!, System.Drawing.FontStyle.Bold)
+        Me.lblAviso.ForeColor = System.Drawing.Color.Red
+        Me.lblAviso.Location = New System.Drawing.Point(8, 39)
+        Me.lblAviso.Name = "lblAviso"
+        Me.lblAviso.Size = New System.Drawing.Size(224, 25)
+        Me.lblAviso.Text = "Captura errónea"
+        Me.lblAviso.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        '
+        'Laser
+        '
+        Me.Laser.ApplyDesignTimeConfiguration = False
+        Me.Laser.ScannerEnabled = False
+        Me.Laser.ScanTimeout = 2500
+        '
+        'lblAvisoError
+        '
+        Me.lblAvisoError.BackColor = System.Drawing.Color.Transparent
+        Me.lblAvisoError.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.lblAvisoError.ForeColor = System.Drawing.Color.Red
+        Me.lblAvisoError.Location = New System.Drawing.Point(4, 64)
+        Me.lblAvisoError.Name = "lblAvisoError"
+        Me.lblAvisoError.Size = New System.Drawing.Size(228, 44)
+        Me.lblAvisoError.Text = "El EAN está asociado a otro artículo"
+        Me.lblAvisoError.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        '
+        'lblEan
+        '
+        Me.lblEan.BackColor = System.Drawing.Color.Transparent
+        Me.lblEan.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.lblEan.Location = New System.Drawing.Point(7, 108)
+        Me.lblEan.Name = "lblEan"
+        Me.lblEan.Size = New System.Drawing.Size(233, 21)
+        Me.lblEan.Text = "8410204105403"
+        Me.lblEan.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        '
+        'lblDescripcion
+        '
+        Me.lblDescripcion.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.lblDescripcion.ForeColor = System.Drawing.Color.SteelBlue
+        Me.lblDescripcion.Location = New System.Drawing.Point(8, 138)
+        Me.lblDescripcion.Name = "lblDescripcion"
+        Me.lblDescripcion.Size = New System.Drawing.Size(224, 57)
+        Me.lblDescripcion.Text = "Aceite Spar Girasol"
+        Me.lblDescripcion.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        '
+        'cmdCerrar
+        '
+        Me.cmdCerrar.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.cmdCerrar.Location = New System.Drawing.Point(126, 263)
+        Me.cmdCerrar.Name = "cmdCerrar"
+        Me.cmdCerrar.Size = New System.Drawing.Size(106, 34)
+        Me.cmdCerrar.TabIndex = 0
+        Me.cmdCerrar.Text = "Cancelar"
+        '
+        'lblCambiar
+        '
+        Me.lblCambiar.Font = New System.Drawing.Font("Tahoma", 10.0!, System.Drawing.FontStyle.Bold)
+        Me.lblCambiar.Location = New System.Drawing.Point(8, 177)
+        Me.lblCambiar.Name = "lblCambiar"
+        Me.lblCambiar.Size = New System.Drawing.Size(232, 57)
+        Me.lblCambiar.Text = "Es un EAN Competencia. ¿Desea cambiarlo y en su lugar asignarlo al artículo actual" & _
+            "?"
+        Me.lblCambiar.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        '
+        'cmdAceptar
+        '
+        Me.cmdAceptar.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.cmdAceptar.Location = New System.Drawing.Point(7, 263)
+        Me.cmdAceptar.Name = "cmdAceptar"
+        Me.cmdAceptar.Size = New System.Drawing.Size(106, 34)
+        Me.cmdAceptar.TabIndex = 8
+        Me.cmdAceptar.Text = "Aceptar"
+        '
+        'frmAvisoError
+        '
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
+        Me.BackColor = System.Drawing.Color.White
+        Me.ClientSize = New System.Drawing.Size(240, 320)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.cmdAceptar)
+        Me.Controls.Add(Me.lblCambiar)
+        Me.Controls.Add(Me.cmdCerrar)
+        Me.Controls.Add(Me.lblDescripcion)
+        Me.Controls.Add(Me.lblEan)
+        Me.Controls.Add(Me.lblAvisoError)
+        Me.Controls.Add(Me.lblAviso)
+        Me.Controls.Add(Me.txtCaption)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+        Me.KeyPreview = True
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmAvisoError"
+        Me.Text = "LorvaLia.NET"
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents txtCaption As System.Windows.Forms.TextBox
+    Friend WithEvents Laser As velrara.datacapture.Laser
+    Friend WithEvents lblAviso As System.Windows.Forms.Label
+    Friend WithEvents lblAvisoError As System.Windows.Forms.Label
+    Friend WithEvents lblEan As System.Windows.Forms.Label
+    Friend WithEvents lblDescripcion As System.Windows.Forms.Label
+    Friend WithEvents cmdCerrar As System.Windows.Forms.Button
+    Friend WithEvents lblCambiar As System.Windows.Forms.Label
+    Friend WithEvents cmdAceptar As System.Windows.Forms.Button
+End Class

@@ -1,0 +1,119 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmComprobacionStock
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    Private mainMenu1 As System.Windows.Forms.MainMenu
+    Friend WithEvents txtCaption As System.Windows.Forms.TextBox
+    Friend WithEvents grdUbicaciones As System.Windows.Forms.DataGrid
+    Friend WithEvents lblArtNombre As System.Windows.Forms.Label
+    Friend WithEvents txtArtCodigo As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents cmdSalir As System.Windows.Forms.Button
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.mainMenu1 = New System.Windows.Forms.MainMenu
+        Me.txtCaption = New System.Windows.Forms.TextBox
+        Me.grdUbicaciones = New System.Windows.Forms.DataGrid
+        Me.lblArtNombre = New System.Windows.Forms.Label
+        Me.txtArtCodigo = New System.Windows.Forms.TextBox
+        Me.Laser = New velrara.datacapture.Laser
+        Me.Label1 = New System.Windows.Forms.Label
+        Me.cmdSalir = New System.Windows.Forms.Button
+        Dim DataGridTableStyle1 As System.Windows.Forms.DataGridTableStyle = New System.Windows.Forms.DataGridTableStyle
+        Me.SuspendLayout()
+        '
+        'txtCaption
+        '
+        Me.txtCaption.BackColor = System.Drawing.SystemColors.Desktop
+        Me.txtCaption.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.txtCaption.ForeColor = System.Drawing.Color.White
+        Me.txtCaption.Location = New System.Drawing.Point(0, 0)
+        Me.txtCaption.Name = "txtCaption"
+        Me.txtCaption.Size = New System.Drawing.Size(240, 22)
+        Me.txtCaption.TabIndex = 7
+        Me.txtCaption.Text = "LorvaLia.NET - Comprobación Stock"
+        '
+        'grdUbicaciones
+        '
+        Me.grdUbicaciones.BackgroundColor = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
+        Me.grdUbicaciones.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
+        Me.grdUbicaciones.Location = New System.Drawing.Point(3, 115)
+        Me.grdUbicaciones.Name = "grdUbicaciones"
+        Me.grdUbicaciones.Size = New System.Drawing.Size(232, 158)
+        Me.grdUbicaciones.TabIndex = 1
+        Me.grdUbicaciones.TableStyles.Add(DataGridTableStyle1)
+        '
+        'lblArtNombre
+        '
+        Me.lblArtNombre.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.lblArtNombre.ForeColor = System.Drawing.Color.Navy
+        Me.lblArtNombre.Location = New System.Drawing.Point(3, 79)
+        Me.lblArtNombre.Name = "lblArtNombre"
+        Me.lblArtNombre.Size = New System.Drawing.Size(232, 29)
+        '
+        'txtArtCodigo
+        '
+        Me.txtArtCodigo.AcceptsTab = True
+        Me.txtArtCodigo.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.txtArtCodigo.Location = New System.Drawing.Point(3, 50)
+        Me.txtArtCodigo.MaxLength = 20
+        Me.txtArtCodigo.Multiline = True
+        Me.txtArtCodigo.Name = "txtArtCodigo"
+        Me.txtArtCodigo.Size = New System.Drawing.Size(232, 20)
+        Me.txtArtCodigo.TabIndex = 0
+        '
+        'Label1
+        '
+        Me.Label1.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.Label1.Location = New System.Drawing.Point(3, 30)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(212, 17)
+        Me.Label1.Text = "CÓDIGO DE ARTÍCULO / EAN:"
+        '
+        'cmdSalir
+        '
+        Me.cmdSalir.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.cmdSalir.Location = New System.Drawing.Point(4, 279)
+        Me.cmdSalir.Name = "cmdSalir"
+        Me.cmdSalir.Size = New System.Drawing.Size(232, 34)
+        Me.cmdSalir.TabIndex = 30
+        Me.cmdSalir.Text = "SALIR"
+        '
+        'frmComprobacionStock
+        '
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
+        Me.BackColor = System.Drawing.Color.White
+        Me.ClientSize = New System.Drawing.Size(240, 320)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.grdUbicaciones)
+        Me.Controls.Add(Me.lblArtNombre)
+        Me.Controls.Add(Me.txtArtCodigo)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.cmdSalir)
+        Me.Controls.Add(Me.txtCaption)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmComprobacionStock"
+        Me.Text = "frmComprobacionStock"
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
