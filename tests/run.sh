@@ -1,0 +1,25 @@
+#!/usr/bin/env bash
+# The README's one test command: restores and builds the whole suite, runs every test project
+# under Mono with xunit's console runner, and ends with a line "N passed, N failed".
+set -u
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+dotnet build Suite.sln -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+out=$(mktemp -d)
+for dll in tests/*/bin/Debug/*.Tests.dll; do
+  name=$(basename "$dll" .dll)
+  timeout 1200 mono "$runner" "$dll" -noshadow -parallel none -xml "$out/$name.xml" || true
+done
+python3 - "$out" <<'PY'
+import glob, sys, xml.etree.ElementTree as ET
+passed = failed = 0
+for f in glob.glob(sys.argv[1] + "/*.xml"):
+    for a in ET.parse(f).getroot().iter("assembly"):
+        passed += int(a.get("passed", 0))
+        failed += int(a.get("failed", 0)) + int(a.get("errors", 0))
+expected = len(glob.glob("tests/*/bin/Debug/*.Tests.dll"))
+failed += expected - len(glob.glob(sys.argv[1] + "/*.xml"))
+print(f"{passed} passed, {failed} failed")
+sys.exit(1 if failed or not passed else 0)
+PY
