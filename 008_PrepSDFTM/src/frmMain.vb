@@ -662,7 +662,7 @@ Public Class frmMain
         cat.Cargar()
         ' User and password are decrypted with clsCrypto only to build this connection string, and
         ' both helper objects are released right after.
-        conServer.ConnectionString = "Server=" & cat.Servidor & ";Database=" & cat.BaseDatos & ";Uid=" & crypt.UnEncryptStr(cat.Usuario, "YOUR_CRYPTO_KEY") & ";Pwd=" & crypt.UnEncryptStr(cat.Password, "YOUR_CRYPTO_KEY")
+        conServer.ConnectionString = "Server=" & cat.Servidor & ";Database=" & cat.BaseDatos & ";Uid=" & crypt.UnEncryptStr(cat.Usuario) & ";Pwd=" & crypt.UnEncryptStr(cat.Password)
         crypt = Nothing
         cat = Nothing
 

@@ -108,7 +108,7 @@ namespace DorveTix
 				oClsConnect.Cargar();
 
 				//Obtenemos los datos de conexión
-				string sCadAux = oClsCrypto.UnEncryptStr(oClsConnect.ConnectionString, "<ENCRYPTION_KEY>");
+				string sCadAux = oClsCrypto.UnEncryptStr(oClsConnect.ConnectionString);
 				
 				String Server = null;
 				String User = null;
@@ -163,7 +163,7 @@ namespace DorveTix
 			oClsConnect.Aplicacion = "AlrivanGEST";
 			oClsConnect.Cargar();
 			//Obtenemos los datos de conexión
-			string sCadAux = oClsCrypto.UnEncryptStr(oClsConnect.ConnectionString, "<ENCRYPTION_KEY>");
+			string sCadAux = oClsCrypto.UnEncryptStr(oClsConnect.ConnectionString);
 			String User = null;
 			String Password = null;
 			foreach (String sAux in sCadAux.Split(';'))

@@ -80,7 +80,7 @@ namespace MileRix
 						}
 						else
 						{
-							conn = new SqlConnection("Data Source=" + obj1.Servidor + ";Initial Catalog=" + obj1.BaseDatos + ";Uid=" + objCrypto.UnEncryptStr(obj1.Usuario, "CRYPTO_KEY_PLACEHOLDER") + ";Pwd=" + objCrypto.UnEncryptStr(obj1.Password, "CRYPTO_KEY_PLACEHOLDER"));
+							conn = new SqlConnection("Data Source=" + obj1.Servidor + ";Initial Catalog=" + obj1.BaseDatos + ";Uid=" + objCrypto.UnEncryptStr(obj1.Usuario) + ";Pwd=" + objCrypto.UnEncryptStr(obj1.Password));
 						}
 						conn.Open();
 

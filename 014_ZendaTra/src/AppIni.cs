@@ -10,5 +10,8 @@ namespace ZendaTra
 		public string Usuario;
 		public string Password;
 		public string ConnectionString;
+		public bool SSPI;
+		public int ConnectionTimeout = 15;
+		public int CommandTimeout = 30;
 	}
 }

@@ -121,6 +121,18 @@ namespace ZendaTra
 							appini.Password += "=" + datos[k];
 						}
 						break;
+					case "sspi":
+						appini.SSPI = datos[1].Trim() == "1" || datos[1].Trim().ToLower() == "true";
+						break;
+					case "connectionstring":
+						appini.ConnectionString = String.Join("=", datos, 1, datos.Length - 1);
+						break;
+					case "connectiontimeout":
+						appini.ConnectionTimeout = int.Parse(datos[1]);
+						break;
+					case "commandtimeout":
+						appini.CommandTimeout = int.Parse(datos[1]);
+						break;
 				}
 			}
 			objReader.Close();

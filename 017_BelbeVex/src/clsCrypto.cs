@@ -1,6 +1,7 @@
 using System;
 using System.Text;
 using System.Security.Cryptography;
+using System.Configuration;
 
 namespace BelbeVex
 {
@@ -40,6 +41,16 @@ namespace BelbeVex
             return Encoding.ASCII.GetString(encrypted);
         }
 
+        /// <summary>
+        /// Decrypts with the key of the running program's configuration (appSettings "CryptoKey");
+        /// an empty string stays empty.
+        /// </summary>
+        public string UnEncryptStr(string str)
+        {
+            if (String.IsNullOrEmpty(str))
+                return "";
+            return UnEncryptStr(str, ConfigurationManager.AppSettings["CryptoKey"]);
+        }
 
         private byte[] HexStringToByteArray(String hex)
         {

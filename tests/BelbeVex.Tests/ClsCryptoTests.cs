@@ -30,5 +30,14 @@ namespace BelbeVex.Tests
             catch (System.Security.Cryptography.CryptographicException) { result = null; }
             Assert.NotEqual("secreto", result);
         }
+    
+        [Fact]
+        public void UnEncryptStr_WithOneArgument_TakesTheKeyFromConfiguration_AndKeepsEmptyEmpty()
+        {
+            clsCrypto crypto = new clsCrypto();
+
+            Assert.Equal("sa", crypto.UnEncryptStr(crypto.EncryptStr("sa", Key)));
+            Assert.Equal("", crypto.UnEncryptStr(""));
+        }
     }
 }
