@@ -5,6 +5,11 @@ set -u
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 dotnet build Suite.sln -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
+# The SQL Server stand-in, on a port of its own with a fresh data folder, for the tests that need it.
+sqldata=$(mktemp -d)
+port=$(bash stubs/SqlServer/start.sh $((20000 + RANDOM % 20000)) "$sqldata") || { echo "0 passed, 1 failed"; exit 1; }
+trap 'kill $(cat "$sqldata/server.pid") 2>/dev/null' EXIT
+export SQLSTANDIN="127.0.0.1,$port"
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 out=$(mktemp -d)
 for dll in tests/*/bin/Debug/*.Tests.dll; do

@@ -89,5 +89,22 @@ namespace ZendaTra.Tests
             Assert.Equal("clave", ini.Password);
             Assert.Equal("Data Source=srv1;Initial Catalog=Contab;User Id=sa; Password=clave;", ini.ConnectionString);
         }
+
+        [Fact]
+        public void GetAlrivanGestConnection_OpensOneSharedConnectionToTheServerOfConnectIni()
+        {
+            string db = StandIn.NewDatabase("Gest", "CREATE TABLE Empresas (Codigo int)");
+            BelbeVex.clsCrypto crypto = new BelbeVex.clsCrypto();
+            File.WriteAllText(tempIni, "[AlrivanGEST]\r\nServidor=" + StandIn.Server + "\r\nBaseDatos=" + db + "\r\nUsuario=" +
+                crypto.EncryptStr(StandIn.User, Key) + "\r\nPassword=" + crypto.EncryptStr(StandIn.Password, Key) + "\r\n");
+            File.WriteAllText(pathFile, tempIni);
+            GalviRixnections.SetPassword(Key);
+
+            System.Data.SqlClient.SqlConnection connection = GalviRixnections.GetAlrivanGestConnection();
+
+            Assert.Equal(System.Data.ConnectionState.Open, connection.State);
+            Assert.Same(connection, GalviRixnections.GetAlrivanGestConnection());
+            Assert.Equal(0, new System.Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM Empresas", connection).ExecuteScalar());
+        }
     }
 }
