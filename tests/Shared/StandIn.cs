@@ -29,6 +29,23 @@ public static class StandIn
         }
     }
 
+    /// <summary>The rows of a query as "a b|c d|".</summary>
+    public static string Rows(string db, string sql)
+    {
+        using (var c = new SqlConnection(ConnectionString(db)))
+        {
+            c.Open();
+            var text = new System.Text.StringBuilder();
+            using (SqlDataReader r = new SqlCommand(sql, c).ExecuteReader())
+                while (r.Read())
+                {
+                    for (int i = 0; i < r.FieldCount; i++) text.Append(i == 0 ? "" : " ").Append(Convert.ToString(r[i], System.Globalization.CultureInfo.InvariantCulture));
+                    text.Append('|');
+                }
+            return text.ToString();
+        }
+    }
+
     public static object Scalar(string db, string sql)
     {
         using (var c = new SqlConnection(ConnectionString(db)))

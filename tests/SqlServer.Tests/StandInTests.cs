@@ -151,7 +151,7 @@ namespace SqlServer.Tests
                 StandIn.Exec(db, sql);
 
             StandIn.Exec(db, "INSERT INTO Vales_Movimientos (Codigo) VALUES (3)");
-            Assert.Equal("125|7.50|", StandIn.Scalar(db, "SELECT group_concat(Num_Vale, '|') FROM (SELECT Num_Vale FROM Vales_Movimientos ORDER BY Codigo)"));
+            Assert.Equal("125|7.50||", StandIn.Rows(db, "SELECT Num_Vale FROM Vales_Movimientos ORDER BY Codigo"));
             Assert.Equal(167, StandIn.Scalar(db, "SELECT SC.XTYPE FROM sysobjects SO INNER JOIN syscolumns SC ON SO.ID = SC.ID WHERE SO.NAME = 'Vales_Movimientos' AND SC.Name = 'Num_Vale'"));
             Assert.Equal(3728, Assert.Throws<SqlException>(() => StandIn.Exec(db, "ALTER TABLE Vales_Movimientos DROP CONSTRAINT PK_Vales_Movimientos")).Number);
         }
