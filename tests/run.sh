@@ -14,7 +14,7 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 out=$(mktemp -d)
 for dll in tests/*/bin/Debug/*.Tests.dll; do
   name=$(basename "$dll" .dll)
-  timeout 1200 mono "$runner" "$dll" -noshadow -parallel none -xml "$out/$name.xml" || true
+  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$out/$name.xml" || true
 done
 python3 - "$out" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET
