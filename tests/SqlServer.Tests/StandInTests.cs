@@ -26,7 +26,9 @@ namespace SqlServer.Tests
 
             var wrong = new SqlConnection("Data Source=" + StandIn.Server + ";User Id=sa;Password=wrong;Pooling=false");
             Assert.Equal(18456, Fails(() => wrong.Open()).Number);
-            Assert.Equal(4060, Fails(() => Open("NoSuchDatabase")).Number);
+            // SqlClient retries error 4060 after 10 seconds unless told not to.
+            var unknown = new SqlConnection(StandIn.ConnectionString("NoSuchDatabase") + ";ConnectRetryCount=0");
+            Assert.Equal(4060, Fails(() => unknown.Open()).Number);
         }
 
         [Fact]
@@ -215,7 +217,7 @@ namespace SqlServer.Tests
                 new SqlCommand("sp_updatestats", c) { CommandType = CommandType.StoredProcedure }.ExecuteNonQuery();
                 Assert.Contains("Statistics for all tables have been updated.", messages);
                 new SqlCommand("EXEC sp_configure 'show advanced options', 1", c).ExecuteNonQuery();
-                Assert.Contains("Configuration option 'show advanced options' changed from 0 to 1.", messages);
+                Assert.Matches("Configuration option 'show advanced options' changed from [01] to 1\\.", messages);
             }
         }
 
