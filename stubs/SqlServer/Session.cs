@@ -136,7 +136,7 @@ namespace SqlServerStandIn
             current.Vars = new Dictionary<string, Var>(StringComparer.OrdinalIgnoreCase);
             try
             {
-                RunBatch(current, sql, false, true);
+                RunBatch(current, sql, false);
                 w.Done(0xFD, 0, 0, 0);
             }
             catch (Exception e)
@@ -209,7 +209,7 @@ namespace SqlServerStandIn
         }
 
         /// <summary>Runs the statements of a batch or a procedure body; RETURN ends a procedure.</summary>
-        private void RunBatch(Scope scope, string sql, bool inProc, bool topLevel)
+        private void RunBatch(Scope scope, string sql, bool inProc)
         {
             var statements = Lexer.Split(Lexer.Tokenize(sql));
             for (int i = 0; i < statements.Count; i++)
@@ -615,7 +615,7 @@ namespace SqlServerStandIn
             if (words[at].Kind == TK.Var && words[at + 1].Text == "=") { statusVar = words[at].Text; at += 2; }
             if (words[at].Text == "(")
             {
-                RunBatch(scope, Values.ToText(Evaluate(scope, words.GetRange(at + 1, Translator.MatchParen(words, at) - at - 1))), inProc, false);
+                RunBatch(scope, Values.ToText(Evaluate(scope, words.GetRange(at + 1, Translator.MatchParen(words, at) - at - 1))), inProc);
                 return;
             }
             int nameEnd = at;
@@ -727,7 +727,7 @@ namespace SqlServerStandIn
                         if (isOutput) outputNames.Add(pname);
                     }
                     int status = 0;
-                    try { RunBatch(target, (string)def[0][2], true, false); }
+                    try { RunBatch(target, (string)def[0][2], true); }
                     catch (ReturnSignal r) { status = r.Status; }
                     foreach (string n in outputNames) outputs[n] = target.Vars[n].Value;
                     return status;
@@ -752,7 +752,7 @@ namespace SqlServerStandIn
                     Arg a = args.Skip(2).FirstOrDefault(x => string.Equals(x.Name, pw[0].Text, StringComparison.OrdinalIgnoreCase));
                     scope.Vars[pw[0].Text] = new Var { Value = Values.Coerce(a?.Value, type), Type = type };
                 }
-                RunBatch(scope, stmt, true, false);
+                RunBatch(scope, stmt, true);
                 foreach (var v in scope.Vars) outputs[v.Key] = v.Value.Value;
             }
             finally { scope.Vars = saved; }
