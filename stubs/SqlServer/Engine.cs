@@ -75,31 +75,39 @@ namespace SqlServerStandIn
 
         public void Dispose() { Conn.Dispose(); }
 
-        public void Exec(string sql, params (string, object)[] args)
+        private SqliteCommand Command(string sql, (string, object)[] args)
         {
-            using var cmd = Conn.CreateCommand();
+            var cmd = Conn.CreateCommand();
             cmd.CommandText = sql;
             foreach (var (n, v) in args) cmd.Parameters.AddWithValue(n, v ?? DBNull.Value);
+            return cmd;
+        }
+
+        public void Exec(string sql, params (string, object)[] args)
+        {
+            using var cmd = Command(sql, args);
             cmd.ExecuteNonQuery();
         }
 
         public object Scalar(string sql, params (string, object)[] args)
         {
-            using var cmd = Conn.CreateCommand();
-            cmd.CommandText = sql;
-            foreach (var (n, v) in args) cmd.Parameters.AddWithValue(n, v ?? DBNull.Value);
+            using var cmd = Command(sql, args);
             object o = cmd.ExecuteScalar();
             return o is DBNull ? null : o;
         }
 
         public List<object[]> Rows(string sql, params (string, object)[] args)
         {
-            using var cmd = Conn.CreateCommand();
-            cmd.CommandText = sql;
-            foreach (var (n, v) in args) cmd.Parameters.AddWithValue(n, v ?? DBNull.Value);
+            using var cmd = Command(sql, args);
             using var r = cmd.ExecuteReader();
+            return ReadRows(r);
+        }
+
+        /// <summary>The remaining rows of a reader, with NULL as null.</summary>
+        public static List<object[]> ReadRows(SqliteDataReader r)
+        {
             var rows = new List<object[]>();
-            while (r.Read()) { var row = new object[r.FieldCount]; r.GetValues(row); rows.Add(row); }
+            while (r.Read()) { var row = new object[r.FieldCount]; r.GetValues(row); rows.Add(row.Select(x => x is DBNull ? null : x).ToArray()); }
             return rows;
         }
 

@@ -413,9 +413,7 @@ namespace SqlServerStandIn
         {
             using var cmd = Command(scope, toks, new Translator(scope).Rewrite(toks));
             using var r = cmd.ExecuteReader();
-            var rows = new List<object[]>();
-            while (r.Read()) { var row = new object[r.FieldCount]; r.GetValues(row); rows.Add(row.Select(x => x is DBNull ? null : x).ToArray()); }
-            use(rows);
+            use(Scope.ReadRows(r));
         }
 
         /// <summary>Runs a translated statement and sends its result set or row count.</summary>
@@ -440,8 +438,7 @@ namespace SqlServerStandIn
                 decls.Add(decl);
             }
             var schema = decls.Any(d => d != null && (d.StartsWith("decimal", StringComparison.OrdinalIgnoreCase) || d.StartsWith("numeric", StringComparison.OrdinalIgnoreCase))) ? r.GetSchemaTable() : null;
-            var rows = new List<object[]>();
-            while (r.Read()) { var row = new object[r.FieldCount]; r.GetValues(row); rows.Add(row.Select(x => x is DBNull ? null : x).ToArray()); }
+            var rows = Scope.ReadRows(r);
             var types = new List<SqlType>();
             var plp = new List<bool>();
             for (int i = 0; i < names.Count; i++)
