@@ -462,9 +462,9 @@ internal sealed class Main
 	private static void SendNotificationMail(MailMessage mail)
 	{
 		SmtpClient smtpClient = new SmtpClient();
-		smtpClient.Credentials = new NetworkCredential("backup@mail.example", "<SMTP_PASSWORD>");
-		smtpClient.Host = "smtp.ionos.es";
-		smtpClient.Port = 587;
+		smtpClient.Credentials = new NetworkCredential(My.MySettings.Default.SmtpUser, My.MySettings.Default.SmtpPassword);
+		smtpClient.Host = My.MySettings.Default.SmtpHost;
+		smtpClient.Port = My.MySettings.Default.SmtpPort;
 		smtpClient.EnableSsl = true;
 		try
 		{
@@ -516,7 +516,7 @@ internal sealed class Main
 		string clientKey = GetClientKey();
 		if (Operators.CompareString(clientKey, "", false) != 0)
 		{
-			WebRequest webRequest = WebRequest.Create("http://software.example/software/SetFechaBackup.aspx?Key=" + clientKey + "&Tipo=" + Tipo);
+			WebRequest webRequest = WebRequest.Create(My.MySettings.Default.NotifyUrl + "?Key=" + clientKey + "&Tipo=" + Tipo);
 			WebProxy webProxy = new WebProxy();
 			try
 			{
