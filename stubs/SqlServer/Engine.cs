@@ -155,7 +155,17 @@ namespace SqlServerStandIn
                         select = "SELECT '" + db + "' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME, CASE type WHEN 'view' THEN 'VIEW' ELSE 'BASE TABLE' END AS TABLE_TYPE FROM " + s + ".sqlite_master WHERE type IN ('table', 'view') AND " + NotInternal();
                         break;
                     case "INFORMATION_SCHEMA.COLUMNS":
-                        select = "SELECT '" + db + "' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION, lower(p.type) AS DATA_TYPE, CASE p.\"notnull\" WHEN 1 THEN 'NO' ELSE 'YES' END AS IS_NULLABLE FROM " + s + ".sqlite_master m JOIN pragma_table_info(m.name, '" + (schema ?? "main").Replace("'", "''") + "') p WHERE m.type IN ('table', 'view') AND " + NotInternal("m.");
+                        select = "SELECT '" + db + "' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION, p.dflt_value AS COLUMN_DEFAULT, " +
+                                 "CASE p.\"notnull\" WHEN 1 THEN 'NO' ELSE 'YES' END AS IS_NULLABLE, TSQL_BASETYPE(p.type) AS DATA_TYPE, TSQL_CHARLEN(p.type) AS CHARACTER_MAXIMUM_LENGTH, " +
+                                 "TSQL_PRECISION(p.type) AS NUMERIC_PRECISION, TSQL_SCALE(p.type) AS NUMERIC_SCALE FROM " + s + ".sqlite_master m JOIN pragma_table_info(m.name, '" + (schema ?? "main").Replace("'", "''") + "') p WHERE m.type IN ('table', 'view') AND " + NotInternal("m.");
+                        break;
+                    case "INFORMATION_SCHEMA.TABLE_CONSTRAINTS":
+                        select = "SELECT '" + db + "' AS CONSTRAINT_CATALOG, 'dbo' AS CONSTRAINT_SCHEMA, TSQL_PKNAME(m.sql, m.name) AS CONSTRAINT_NAME, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, 'PRIMARY KEY' AS CONSTRAINT_TYPE FROM " + s + ".sqlite_master m " +
+                                 "WHERE m.type = 'table' AND " + NotInternal("m.") + " AND EXISTS (SELECT 1 FROM pragma_table_info(m.name, '" + (schema ?? "main").Replace("'", "''") + "') p WHERE p.pk > 0)";
+                        break;
+                    case "INFORMATION_SCHEMA.KEY_COLUMN_USAGE":
+                        select = "SELECT '" + db + "' AS CONSTRAINT_CATALOG, 'dbo' AS CONSTRAINT_SCHEMA, TSQL_PKNAME(m.sql, m.name) AS CONSTRAINT_NAME, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.pk AS ORDINAL_POSITION FROM " + s + ".sqlite_master m " +
+                                 "JOIN pragma_table_info(m.name, '" + (schema ?? "main").Replace("'", "''") + "') p WHERE m.type = 'table' AND p.pk > 0 AND " + NotInternal("m.");
                         break;
                     case "INFORMATION_SCHEMA.ROUTINES":
                         select = "SELECT '" + db + "' AS ROUTINE_CATALOG, 'dbo' AS ROUTINE_SCHEMA, name AS ROUTINE_NAME, 'PROCEDURE' AS ROUTINE_TYPE, body AS ROUTINE_DEFINITION FROM " + s + ".__procs";
@@ -315,6 +325,15 @@ namespace SqlServerStandIn
 
         private static string BaseType(string decl) => (decl ?? "").Split('(')[0].Trim().ToLowerInvariant();
 
+        /// <summary>Precision (part 0) or scale (part 1) of a decimal or numeric type; null for others.</summary>
+        private static long? Numeric(string decl, int part, long missing)
+        {
+            string b = BaseType(decl);
+            if (b != "decimal" && b != "numeric") return null;
+            string[] sizes = decl.Contains("(") ? decl.Split('(', ')')[1].Split(',') : new string[0];
+            return sizes.Length > part ? long.Parse(sizes[part].Trim()) : missing;
+        }
+
         public static void Register(SqliteConnection conn)
         {
             conn.CreateFunction("TSQL_XTYPE", (string decl) => XTypes.TryGetValue(BaseType(decl), out int x) ? x : 0);
@@ -325,6 +344,22 @@ namespace SqlServerStandIn
                 int size = open > 0 && int.TryParse(decl.Substring(open + 1).Split(',', ')')[0], out int n) ? n : -1;
                 if (b.Contains("char") || b.Contains("binary")) return size < 0 ? -1 : b.StartsWith("n") ? size * 2 : size;
                 return b switch { "bigint" => 8, "int" or "integer" => 4, "smallint" => 2, "tinyint" or "bit" => 1, "money" or "float" or "datetime" => 8, "decimal" or "numeric" => 9, _ => 16 };
+            });
+            conn.CreateFunction("TSQL_BASETYPE", (string decl) => BaseType(decl));
+            conn.CreateFunction("TSQL_CHARLEN", (string decl) =>
+            {
+                string b = BaseType(decl);
+                if (!b.Contains("char") && !b.Contains("binary")) return (long?)null;
+                string size = decl.Contains("(") ? decl.Split('(', ')')[1].Trim() : "1";
+                return size.Equals("max", StringComparison.OrdinalIgnoreCase) ? -1 : long.Parse(size);
+            });
+            conn.CreateFunction("TSQL_PRECISION", (string decl) => Numeric(decl, 0, 18));
+            conn.CreateFunction("TSQL_SCALE", (string decl) => Numeric(decl, 1, 0));
+            conn.CreateFunction("TSQL_PKNAME", (string sql, string table) =>
+            {
+                var toks = Lexer.Tokenize(sql ?? "").Where(t => t.Kind != TK.WS).ToList();
+                int at = toks.FindIndex(t => t.Is("PRIMARY"));
+                return at >= 2 && toks[at - 2].Is("CONSTRAINT") ? toks[at - 1].Name : "PK_" + table;
             });
             conn.CreateFunction("TSQL_CHARINDEX", (string find, string s) => s == null || find == null ? (long?)null : s.IndexOf(find, StringComparison.OrdinalIgnoreCase) + 1);
             conn.CreateFunction("TSQL_LEFT", (string s, long n) => s == null ? null : s.Substring(0, (int)Math.Min(n, s.Length)));

@@ -522,7 +522,10 @@ namespace SqlServerStandIn
 
         private void AlterTable(Scope scope, List<Tok> toks, List<Tok> words, bool inProc)
         {
-            string table = scope.TableName(words[2].Name) ?? throw new SqlError(4902, "Cannot find the object \"" + words[2].Name + "\" because it does not exist or you do not have permissions.");
+            int nameAt = 2;
+            while (words[nameAt + 1].Text == ".") nameAt += 2;
+            string table = scope.TableName(words[nameAt].Name) ?? throw new SqlError(4902, "Cannot find the object \"" + words[nameAt].Name + "\" because it does not exist or you do not have permissions.");
+            words = words.Take(2).Concat(words.Skip(nameAt)).ToList();
             string action = words[3].Text.ToUpperInvariant();
             int actionAt = toks.IndexOf(words[3]);
             var rest = toks.Skip(actionAt + 1).ToList();
@@ -553,6 +556,19 @@ namespace SqlServerStandIn
             {
                 foreach (var def in Scope.SplitTopLevel(rest))
                     scope.Exec("ALTER TABLE " + Translator.Quote(table) + " ADD COLUMN " + new Translator(scope).Rewrite(def));
+            }
+            else if (action == "ALTER" && words[4].Is("COLUMN"))
+            {
+                var def = rest.SkipWhile(t => !t.Is("COLUMN")).Skip(1).ToList();
+                string column = def.First(t => t.Kind != TK.WS).Name;
+                scope.Rebuild(table, defs =>
+                {
+                    int at = defs.FindIndex(d => Scope.IsColumnDef(d) && d.First(t => t.Kind != TK.WS).Name.Equals(column, StringComparison.OrdinalIgnoreCase));
+                    if (at < 0) throw new SqlError(4924, "ALTER TABLE ALTER COLUMN failed because column '" + column + "' does not exist in table '" + table + "'.");
+                    int constraint = defs[at].FindIndex(t => t.Is("CONSTRAINT") || t.Is("DEFAULT"));
+                    defs[at] = Lexer.Tokenize(new Translator(scope).Rewrite(def) + (constraint < 0 ? "" : " " + Lexer.Text(defs[at].Skip(constraint))));
+                    return defs;
+                });
             }
             else if (action == "DROP" && words[4].Is("COLUMN"))
             {

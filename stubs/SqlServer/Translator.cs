@@ -9,8 +9,9 @@
 //   TRUNCATE TABLE t; SET IDENTITY_INSERT t ON|OFF                   012
 //   [db].[dbo].[t], db.dbo.sysobjects, dbo.t                        010, 013
 //   sysobjects / syscolumns with xtype codes (U, 56 int, 60 money)   013
-//   Information_Schema.ROUTINES / TABLES, sys.databases              010, 005
-//   ALTER TABLE t ADD c type NULL | DROP COLUMN c                   013
+//   Information_Schema.ROUTINES / TABLES / COLUMNS / TABLE_CONSTRAINTS /
+//   KEY_COLUMN_USAGE, sys.databases                                  010, 013 (ZalriLio), 005
+//   ALTER TABLE [dbo].t ADD c type NULL | DROP COLUMN c | ALTER COLUMN c type NULL   013
 //   ALTER TABLE t ADD CONSTRAINT DF DEFAULT ('') FOR c               013
 //   ALTER TABLE t DROP CONSTRAINT c | DROP PK_x                      013
 //   CONVERT(VARCHAR, money) giving 125.00, REPLACE(...)              013
