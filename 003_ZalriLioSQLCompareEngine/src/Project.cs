@@ -14,7 +14,8 @@ using ZalriLio.SQLCompare.Engine.Settings;
 using ZalriLio.SQLCompare.Engine.UIProject.UIProject;
 using ZalriLio.Shared.Utils;
 using ZalriLio.Shared.Utils.IO;
-using ZalriLio.Shared.Utils.IO.Serialization;
+using ZalriLio.Legacy.Serialization;
+using ZalriLio.SQLCompare.Engine.IO;
 using ZalriLio.Shared.SQL;
 
 namespace ZalriLio.SQLCompare.Engine
@@ -362,7 +363,7 @@ namespace ZalriLio.SQLCompare.Engine
             // ProblemsLoadingProject so the UI can show it.
             if (versionId > Version )
             {
-                Logging.Project.LogWarning("You are trying to open a later project version.  Some newer settings may not be loaded correctly. Version Id: " + versionId);
+                UIProject.UIProject.Logging.Project.LogWarning("You are trying to open a later project version.  Some newer settings may not be loaded correctly. Version Id: " + versionId);
                 m_ProblemsLoadingProject.Add("You are trying to open a later project version.  Some newer settings may not be loaded correctly. ");
             }
 
@@ -371,8 +372,8 @@ namespace ZalriLio.SQLCompare.Engine
             if (versionId >= 1)
             {
                 AddTypes(formatter);
-                m_DataSource1     =  formatter.ReadObject("DataSource1") as DataSource;
-                m_DataSource2     =  formatter.ReadObject("DataSource2") as DataSource;
+                m_DataSource1     =  formatter.ReadObject("DataSource1") as IDataSource;
+                m_DataSource2     =  formatter.ReadObject("DataSource2") as IDataSource;
 
                 m_LastCompared    = formatter.ReadDateTime("LastCompared");
 
@@ -390,7 +391,7 @@ namespace ZalriLio.SQLCompare.Engine
                     catch (UnknownOptionException ex)
                     {
                         string message = "The project contains an unrecognised option, using ZalriLio defaults instead. " + ex.Message;
-                        Logging.Project.LogWarning(ex, message);
+                        UIProject.UIProject.Logging.Project.LogWarning(ex, message);
                         m_ProblemsLoadingProject.Add(message);
                         m_SCOptions = Options.Default;
                     }
@@ -498,8 +499,8 @@ namespace ZalriLio.SQLCompare.Engine
             // nothing.
             if (versionId == 9 || versionId == 4)
             {
-                m_DataSource1  = formatter.ReadObject("DataSource1") as DataSource;
-                m_DataSource2  = formatter.ReadObject("DataSource2") as DataSource;
+                m_DataSource1  = formatter.ReadObject("DataSource1") as IDataSource;
+                m_DataSource2  = formatter.ReadObject("DataSource2") as IDataSource;
                 m_LastCompared = formatter.ReadDateTime("LastCompared");
                 m_Direction=(SynchronizationDirection)formatter.ReadInt("Direction");
                 m_UserNote    = formatter.ReadString("UserNote", true);
@@ -586,8 +587,8 @@ namespace ZalriLio.SQLCompare.Engine
             // nothing.
             if (versionId == 5 || versionId == 7 || versionId == 8 || versionId == 9)
             {
-                m_DataSource1    = formatter.ReadObject("DataSource1") as DataSource;
-                m_DataSource2    = formatter.ReadObject("DataSource2") as DataSource;
+                m_DataSource1    = formatter.ReadObject("DataSource1") as IDataSource;
+                m_DataSource2    = formatter.ReadObject("DataSource2") as IDataSource;
                 m_LastCompared   = formatter.ReadDateTime("LastCompared");
                 m_SCOptions      = Options.FromOldOptionsLong(formatter.ReadInt64("Options"));
                 m_InRecycleBin   = formatter.ReadBool("InRecycleBin");
@@ -625,7 +626,7 @@ namespace ZalriLio.SQLCompare.Engine
                                 }
                                 catch ( ArgumentException e)
                                 {
-                                    Logging.Project.LogWarning(e, "Error loading filter argument. " + e.Message);
+                                    UIProject.UIProject.Logging.Project.LogWarning(e, "Error loading filter argument. " + e.Message);
                                 }
                             }
                         }
@@ -1082,9 +1083,9 @@ namespace ZalriLio.SQLCompare.Engine
         public void ChangeSynchronizationDirection()
         {
 
-            // Forward becomes Backward, and every other value becomes Forward. The change goes
+            // From1To2 becomes From2To1, and every other value becomes From1To2. The change goes
             // through the Direction setter, so dirty tracking applies.
-            Direction = (Direction == SynchronizationDirection.Forward) ? SynchronizationDirection.Backward : SynchronizationDirection.Forward;
+            Direction = (Direction == SynchronizationDirection.From1To2) ? SynchronizationDirection.From2To1 : SynchronizationDirection.From1To2;
         }
 
         /// <summary>

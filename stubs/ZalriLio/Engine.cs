@@ -44,7 +44,7 @@ namespace ZalriLio.SQLCompare.Engine
     }
 
     /// <summary>How to reach one database: a SQL login, or integrated security.</summary>
-    public class ConnectionProperties
+    public partial class ConnectionProperties
     {
         public ConnectionProperties(string serverName, string databaseName)
         {
@@ -82,7 +82,7 @@ namespace ZalriLio.SQLCompare.Engine
         }
     }
 
-    public class SqlCompareException : Exception
+    public partial class SqlCompareException : Exception
     {
         public SqlCompareException(string message, Exception inner = null) : base(message, inner)
         {

@@ -7,13 +7,10 @@ using System.Xml;
 using ZalriLio.Legacy.Serialization;
 using ZalriLio.SQLCompare.Engine.Filter;
 using ZalriLio.SQLCompare.Engine.IO;
-using ZalriLio.SQLCompare.Engine.Logging;
 using ZalriLio.SQLCompare.Engine.Model;
-using ZalriLio.SQLCompare.Engine.Options;
 using ZalriLio.SQLCompare.Engine.ReadFromBackup;
 using ZalriLio.SQLCompare.Engine.ReadFromFolder;
 using ZalriLio.SQLCompare.Engine.Settings;
-using Logging = ZalriLio.SQLCompare.Engine.Logging.Logging;
 
 
 namespace ZalriLio.SQLCompare.Engine.UIProject.UIProject;

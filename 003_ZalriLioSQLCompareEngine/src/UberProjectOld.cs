@@ -1,0 +1,32 @@
+namespace ZalriLio.SQLCompare.Engine
+{
+    /// <summary>
+    /// A project read from an old SQL Compare project file; saving writes the current format.
+    /// </summary>
+    public class UberProjectOldSqlCompare : Project
+    {
+        public UberProjectOldSqlCompare()
+        {
+            m_DeserializationMode = UberProjectDeserializationMode.SQLCompare;
+        }
+    }
+
+    /// <summary>
+    /// A project read from an old SQL Data Compare project file; saving writes the current format.
+    /// </summary>
+    public class UberProjectOldDataCompare : Project
+    {
+        public UberProjectOldDataCompare()
+        {
+            m_DeserializationMode = UberProjectDeserializationMode.SQLDataCompare;
+        }
+    }
+}
+
+namespace System.Runtime.CompilerServices
+{
+    /// <summary>Lets the records of this library compile for .NET Framework.</summary>
+    internal static class IsExternalInit
+    {
+    }
+}
