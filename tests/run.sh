@@ -8,8 +8,11 @@ dotnet build Suite.sln -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
 # The SQL Server stand-in, on a port of its own with a fresh data folder, for the tests that need it.
 sqldata=$(mktemp -d)
 port=$(bash stubs/SqlServer/start.sh $((20000 + RANDOM % 20000)) "$sqldata") || { echo "0 passed, 1 failed"; exit 1; }
-trap 'kill $(cat "$sqldata/server.pid") 2>/dev/null' EXIT
-export SQLSTANDIN="127.0.0.1,$port"
+# A second one plays the LocalDB instance (stubs/SqlLocalDb: its owner logs in with no credentials).
+ldbdata=$(mktemp -d)
+ldbport=$(bash stubs/SqlServer/start.sh $((port + 1)) "$ldbdata" stubs/SqlLocalDb/logins.txt) || { echo "0 passed, 1 failed"; exit 1; }
+trap 'kill $(cat "$sqldata/server.pid") $(cat "$ldbdata/server.pid") 2>/dev/null' EXIT
+export SQLSTANDIN="127.0.0.1,$port" SQLLOCALDB_SERVER="127.0.0.1,$ldbport"
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 out=$(mktemp -d)
 for dll in tests/*/bin/Debug/*.Tests.dll; do

@@ -68,8 +68,12 @@ namespace SqlServerStandIn
             Exec("PRAGMA busy_timeout = 10000");
             Exec("CREATE TABLE IF NOT EXISTS __procs (name TEXT PRIMARY KEY COLLATE NOCASE, params TEXT, body TEXT)");
             Exec("CREATE TABLE IF NOT EXISTS __identity (tbl TEXT COLLATE NOCASE, col TEXT COLLATE NOCASE, seed INTEGER, incr INTEGER)");
+            Exec("CREATE TABLE IF NOT EXISTS __schemas (name TEXT PRIMARY KEY COLLATE NOCASE)");
             if (db.Equals("master", StringComparison.OrdinalIgnoreCase))
+            {
                 Exec("CREATE TABLE IF NOT EXISTS __configure (name TEXT PRIMARY KEY COLLATE NOCASE, value INTEGER)");
+                Exec("CREATE TABLE IF NOT EXISTS __dboptions (db TEXT COLLATE NOCASE, name TEXT COLLATE NOCASE, value INTEGER, PRIMARY KEY (db, name))");
+            }
             Functions.Register(Conn);
         }
 
@@ -131,13 +135,28 @@ namespace SqlServerStandIn
             string db = (schema ?? Db).Replace("'", "''");
             if (name == "sys.databases")
             {
-                Exec("CREATE TEMP TABLE IF NOT EXISTS \"sys.databases\" (name TEXT, database_id INTEGER, create_date TEXT, compatibility_level INTEGER, collation_name TEXT, state_desc TEXT)");
+                Exec("CREATE TEMP TABLE IF NOT EXISTS \"sys.databases\" (name TEXT, database_id INTEGER, create_date datetime, compatibility_level INTEGER, collation_name TEXT, state_desc TEXT, " +
+                     string.Join(", ", DatabaseOptions.Select(o => "is_" + o + "_on bit")) + ")");
                 Exec("DELETE FROM temp.\"sys.databases\"");
+                var set = new Dictionary<string, long>(StringComparer.OrdinalIgnoreCase);
+                using (var master = new Scope(Server, "master"))
+                    foreach (var row in master.Rows("SELECT db, name, value FROM __dboptions"))
+                        set[row[0] + "/" + row[1]] = (long)row[2];
                 int id = 1;
                 foreach (string d in Server.Databases())
-                    Exec("INSERT INTO temp.\"sys.databases\" VALUES (@n, @i, @c, 110, 'Latin1_General_CI_AS', 'ONLINE')",
-                        ("@n", d), ("@i", id++), ("@c", Values.DateText(File.GetCreationTime(Server.PathOf(d)))));
+                    Exec("INSERT INTO temp.\"sys.databases\" VALUES (@n, @i, @c, 110, 'Latin1_General_CI_AS', 'ONLINE', " + string.Join(", ", DatabaseOptions.Select(o => "@" + o)) + ")",
+                        new[] { ("@n", (object)d), ("@i", id++), ("@c", Values.DateText(File.GetCreationTime(Server.PathOf(d)))) }
+                            .Concat(DatabaseOptions.Select(o => ("@" + o, (object)(set.TryGetValue(d + "/" + o, out long v) ? v : o.StartsWith("auto_create") || o == "auto_update_stats" ? 1L : 0L)))).ToArray());
                 return "temp.\"sys.databases\"";
+            }
+            if (name == "sys.syslogins")
+            {
+                Exec("CREATE TEMP TABLE IF NOT EXISTS \"sys.syslogins\" (name TEXT, loginname TEXT, sid BLOB)");
+                Exec("DELETE FROM temp.\"sys.syslogins\"");
+                foreach (string login in Server.Logins.Keys)
+                    Exec("INSERT INTO temp.\"sys.syslogins\" VALUES (@n, @n, @s)", ("@n", login),
+                        ("@s", login.Equals("sa", StringComparison.OrdinalIgnoreCase) ? new byte[] { 1 } : System.Security.Cryptography.MD5.Create().ComputeHash(System.Text.Encoding.UTF8.GetBytes(login))));
+                return "temp.\"sys.syslogins\"";
             }
             if (!views.Contains(view))
             {
@@ -167,6 +186,10 @@ namespace SqlServerStandIn
                         select = "SELECT '" + db + "' AS CONSTRAINT_CATALOG, 'dbo' AS CONSTRAINT_SCHEMA, TSQL_PKNAME(m.sql, m.name) AS CONSTRAINT_NAME, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.pk AS ORDINAL_POSITION FROM " + s + ".sqlite_master m " +
                                  "JOIN pragma_table_info(m.name, '" + (schema ?? "main").Replace("'", "''") + "') p WHERE m.type = 'table' AND p.pk > 0 AND " + NotInternal("m.");
                         break;
+                    case "sys.schemas":
+                        select = "SELECT 'dbo' AS name, 1 AS schema_id, 1 AS principal_id UNION ALL SELECT 'guest', 2, 2 UNION ALL SELECT 'INFORMATION_SCHEMA', 3, 3 UNION ALL SELECT 'sys', 4, 4 " +
+                                 "UNION ALL SELECT name, 4 + rowid, 1 FROM " + s + ".__schemas";
+                        break;
                     case "INFORMATION_SCHEMA.ROUTINES":
                         select = "SELECT '" + db + "' AS ROUTINE_CATALOG, 'dbo' AS ROUTINE_SCHEMA, name AS ROUTINE_NAME, 'PROCEDURE' AS ROUTINE_TYPE, body AS ROUTINE_DEFINITION FROM " + s + ".__procs";
                         break;
@@ -178,6 +201,26 @@ namespace SqlServerStandIn
             }
             return "temp." + Translator.Quote(view);
         }
+
+        /// <summary>The on/off options of a database that sys.databases shows as is_&lt;option&gt;_on.</summary>
+        public static readonly string[] DatabaseOptions =
+        {
+            "ansi_null_default", "ansi_nulls", "ansi_padding", "ansi_warnings", "arithabort", "auto_close", "auto_create_stats", "auto_shrink",
+            "auto_update_stats_async", "auto_update_stats", "concat_null_yields_null", "cursor_close_on_commit", "date_correlation", "db_chaining",
+            "honor_broker_priority", "numeric_roundabort", "quoted_identifier", "read_committed_snapshot", "recursive_triggers",
+            "transform_noise_words", "trustworthy", "change_tracking"
+        };
+
+        /// <summary>An object name as SQLite keeps it: [dbo].[t] is t, [s].[f] is "s.f".</summary>
+        public static string ObjectName(string text)
+        {
+            var parts = Lexer.Tokenize(text).Where(t => t.IsName).Select(t => t.Name).ToList();
+            if (parts.Count > 1 && parts[parts.Count - 2].Equals("dbo", StringComparison.OrdinalIgnoreCase)) return parts.Last();
+            return string.Join(".", parts.Skip(Math.Max(0, parts.Count - 2)));
+        }
+
+        public bool ObjectExists(string name) =>
+            Scalar("SELECT 1 FROM sqlite_master WHERE type IN ('table', 'view') AND name = @n COLLATE NOCASE", ("@n", name)) != null;
 
         /// <summary>The declared type of a column of one of the tables a statement names.</summary>
         public SqlType ColumnType(List<Tok> toks, string column)
@@ -364,6 +407,10 @@ namespace SqlServerStandIn
             conn.CreateFunction("TSQL_CHARINDEX", (string find, string s) => s == null || find == null ? (long?)null : s.IndexOf(find, StringComparison.OrdinalIgnoreCase) + 1);
             conn.CreateFunction("TSQL_LEFT", (string s, long n) => s == null ? null : s.Substring(0, (int)Math.Min(n, s.Length)));
             conn.CreateFunction("TSQL_RIGHT", (string s, long n) => s == null ? null : s.Substring(s.Length - (int)Math.Min(n, s.Length)));
+            conn.CreateFunction("TSQL_QUOTENAME", (string s) => s == null ? null : "[" + s.Replace("]", "]]") + "]");
+            conn.CreateFunction("TSQL_SERVERPROPERTY", (string p) => p == null ? null : p.Equals("ProductVersion", StringComparison.OrdinalIgnoreCase) ? "11.0.3128.0" :
+                p.Equals("ServerName", StringComparison.OrdinalIgnoreCase) || p.Equals("MachineName", StringComparison.OrdinalIgnoreCase) ? "STANDIN" :
+                p.Equals("Edition", StringComparison.OrdinalIgnoreCase) ? "Developer Edition (stand-in)" : null);
             conn.CreateFunction("TSQL_NEWID", () => Guid.NewGuid().ToString().ToUpperInvariant(), false);
             conn.CreateFunction("TSQL_DATETIME", (object v) => v == null ? null : Values.DateText(Values.ToDateTime(v)));
         }

@@ -310,14 +310,28 @@ namespace SqlServerStandIn
                 case "DBCC":
                     CheckDb(scope, words, inProc);
                     return;
+                case "IF":
+                    If(scope, toks, inProc);
+                    return;
                 case "CREATE":
                     if (k1 == "DATABASE")
                     {
                         if (server.Resolve(words[2].Name) != null) throw new SqlError(1801, "Database '" + words[2].Name + "' already exists. Choose a different database name.");
                         using (new Scope(server, words[2].Name)) { }
+                        int trustworthy = words.FindIndex(t => t.Is("TRUSTWORTHY"));
+                        if (trustworthy > 0 && words[trustworthy + 1].Is("ON")) SetDatabaseOption(words[2].Name, "trustworthy", true);
                         Done(inProc, null);
                         return;
                     }
+                    if (k1 == "SCHEMA")
+                    {
+                        if (Convert.ToInt64(scope.Scalar("SELECT COUNT(*) FROM __schemas WHERE name = @n", ("@n", words[2].Name))) > 0 || words[2].Is("dbo") || words[2].Is("sys"))
+                            throw new SqlError(2714, "There is already an object named '" + words[2].Name + "' in the database.");
+                        scope.Exec("INSERT INTO __schemas VALUES (@n)", ("@n", words[2].Name));
+                        Done(inProc, null);
+                        return;
+                    }
+                    if (k1 == "FUNCTION") { CreateFunction(scope, toks, words); Done(inProc, null); return; }
                     if (k1 == "PROC" || k1 == "PROCEDURE") { CreateProcedure(scope, toks); Done(inProc, null); return; }
                     if (k1 == "TABLE") { CreateTable(scope, toks, inProc); return; }
                     break;
@@ -327,6 +341,15 @@ namespace SqlServerStandIn
                         string db = server.Resolve(words[2].Name) ?? throw new SqlError(3701, "Cannot drop the database '" + words[2].Name + "', because it does not exist or you do not have permission.");
                         if (db.Equals(current.Db, StringComparison.OrdinalIgnoreCase)) throw new SqlError(3702, "Cannot drop database \"" + db + "\" because it is currently in use.");
                         File.Delete(server.PathOf(db));
+                        using (var master = new Scope(server, "master")) master.Exec("DELETE FROM __dboptions WHERE db = @d", ("@d", db));
+                        Done(inProc, null);
+                        return;
+                    }
+                    if (k1 == "FUNCTION")
+                    {
+                        string name = Scope.ObjectName(Lexer.Text(toks.SkipWhile(t => !t.Is("FUNCTION")).Skip(1)));
+                        if (!scope.ObjectExists(name)) throw new SqlError(3701, "Cannot drop the function '" + name + "', because it does not exist or you do not have permission.", 11);
+                        scope.Exec("DROP VIEW " + Translator.Quote(name));
                         Done(inProc, null);
                         return;
                     }
@@ -342,6 +365,24 @@ namespace SqlServerStandIn
                     break;
                 case "ALTER":
                     if (k1 == "TABLE") { AlterTable(scope, toks, words, inProc); return; }
+                    if (k1 == "DATABASE" && words.Count > 5 && words[3].Is("SET"))
+                    {
+                        string db = server.Resolve(words[2].Name) ?? throw new SqlError(5011, "User does not have permission to alter database '" + words[2].Name + "', the database does not exist, or the database is not in a state that allows access checks.", 14);
+                        string option = words[4].Text.ToLowerInvariant().Replace("_statistics", "_stats").Replace("_optimization", "");
+                        if (!Scope.DatabaseOptions.Contains(option)) throw new SqlError(102, "Incorrect syntax near '" + words[4].Text + "'.", 15);
+                        Tok value = words[5].Text == "=" ? words[6] : words[5];
+                        SetDatabaseOption(db, option, value.Is("ON"));
+                        Done(inProc, null);
+                        return;
+                    }
+                    if (k1 == "AUTHORIZATION")
+                    {
+                        int db = words.FindIndex(t => t.Text == "::") + 1;
+                        if (db > 0 && server.Resolve(words[db].Name) == null) throw new SqlError(15151, "Cannot find the database '" + words[db].Name + "', because it does not exist or you do not have permission.");
+                        if (!server.Logins.ContainsKey(words.Last().Name)) throw new SqlError(15151, "Cannot find the principal '" + words.Last().Name + "', because it does not exist or you do not have permission.");
+                        Done(inProc, null);
+                        return;
+                    }
                     if (k1 == "INDEX")
                     {
                         int on = words.FindIndex(t => t.Is("ON"));
@@ -592,6 +633,61 @@ namespace SqlServerStandIn
             }
             else throw new SqlError(102, "Incorrect syntax near '" + words[3].Text + "'.", 15);
             Done(inProc, null);
+        }
+
+        private void SetDatabaseOption(string db, string option, bool on)
+        {
+            using var master = new Scope(server, "master");
+            master.Exec("INSERT OR REPLACE INTO __dboptions VALUES (@d, @n, @v)", ("@d", db), ("@n", option), ("@v", on ? 1 : 0));
+        }
+
+        private static readonly string[] BodyStarters =
+            { "BEGIN", "EXEC", "EXECUTE", "DROP", "CREATE", "ALTER", "INSERT", "UPDATE", "DELETE", "SET", "PRINT", "RETURN", "DECLARE", "SELECT", "TRUNCATE", "USE" };
+
+        /// <summary>IF condition statement-or-BEGIN...END [ELSE statement-or-BEGIN...END].</summary>
+        private void If(Scope scope, List<Tok> toks, bool inProc)
+        {
+            int ifAt = toks.FindIndex(t => t.Is("IF"));
+            int depth = 0, bodyAt = -1;
+            for (int i = ifAt + 1; i < toks.Count && bodyAt < 0; i++)
+            {
+                if (toks[i].Text == "(") depth++;
+                else if (toks[i].Text == ")") depth--;
+                else if (depth == 0 && toks[i].Kind == TK.Word && BodyStarters.Any(w => toks[i].Is(w))) bodyAt = i;
+            }
+            if (bodyAt < 0) throw new SqlError(102, "Incorrect syntax near the end of the IF statement.", 15);
+            var condition = Lexer.Tokenize("CASE WHEN ").Concat(toks.GetRange(ifAt + 1, bodyAt - ifAt - 1)).Concat(Lexer.Tokenize(" THEN 1 ELSE 0 END")).ToList();
+            bool yes = Convert.ToInt64(Evaluate(scope, condition)) == 1;
+            var rest = toks.Skip(bodyAt).ToList();
+            int elseAt = -1;
+            depth = 0;
+            for (int i = 0; i < rest.Count && elseAt < 0; i++)
+            {
+                if (rest[i].Text == "(" || rest[i].Is("CASE") || rest[i].Is("BEGIN")) depth++;
+                else if (rest[i].Text == ")" || rest[i].Is("END")) depth--;
+                else if (depth == 0 && rest[i].Is("ELSE")) elseAt = i;
+            }
+            var chosen = yes ? rest.Take(elseAt < 0 ? rest.Count : elseAt).ToList() : elseAt < 0 ? new List<Tok>() : rest.Skip(elseAt + 1).ToList();
+            var words = chosen.Where(t => t.Kind != TK.WS).ToList();
+            if (words.Count == 0) return;
+            if (words[0].Is("BEGIN") && words.Last().Is("END") && !(words.Count > 1 && (words[1].Is("TRAN") || words[1].Is("TRANSACTION"))))
+                chosen = chosen.Skip(chosen.IndexOf(words[0]) + 1).Take(chosen.LastIndexOf(words.Last()) - chosen.IndexOf(words[0]) - 1).ToList();
+            RunBatch(scope, Lexer.Text(chosen), inProc);
+        }
+
+        /// <summary>CREATE FUNCTION s.f() RETURNS TABLE AS RETURN SELECT ...: an inline
+        /// table-valued function without parameters, kept as a view named "s.f".</summary>
+        private void CreateFunction(Scope scope, List<Tok> toks, List<Tok> words)
+        {
+            int open = toks.FindIndex(t => t.Text == "(");
+            string name = Scope.ObjectName(Lexer.Text(toks.Take(open).SkipWhile(t => !t.Is("FUNCTION")).Skip(1)));
+            int ret = words.FindIndex(t => t.Is("RETURN"));
+            if (!words.Any(t => t.Is("TABLE")) || ret < 0) throw new SqlError(40000, "Only inline table-valued functions are supported by the stand-in.");
+            if (name.Contains('.') && Convert.ToInt64(scope.Scalar("SELECT COUNT(*) FROM __schemas WHERE name = @n", ("@n", name.Substring(0, name.IndexOf('.'))))) == 0)
+                throw new SqlError(2760, "The specified schema name \"" + name.Substring(0, name.IndexOf('.')) + "\" either does not exist or you do not have permission to use it.");
+            if (scope.ObjectExists(name)) throw new SqlError(2714, "There is already an object named '" + name + "' in the database.");
+            var select = toks.Skip(toks.IndexOf(words[ret]) + 1).ToList();
+            scope.Exec("CREATE VIEW " + Translator.Quote(name) + " AS " + new Translator(scope).Rewrite(select));
         }
 
         private void CreateProcedure(Scope scope, List<Tok> toks)

@@ -22,6 +22,11 @@
 //   UPDATE STATISTICS (in the customer procedures that 010 calls)     010
 //   CREATE/DROP DATABASE, CREATE TABLE with T-SQL types and IDENTITY,
 //   CREATE PROCEDURE with parameters and a body ending in RETURN n    tests and set-up
+//   IF [NOT] EXISTS (...) / IF expr, BEGIN ... END, ELSE; DECLARE/SET  005
+//   CREATE/ALTER DATABASE ... SET option ON|OFF, ALTER AUTHORIZATION,
+//   sys.databases option columns, sys.schemas, sys.syslogins, 0x01,
+//   CREATE SCHEMA, CREATE/DROP FUNCTION s.f() RETURNS TABLE AS RETURN SELECT,
+//   OBJECT_ID('s.f'), SERVERPROPERTY('ProductVersion'), QUOTENAME()  005
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -103,6 +108,12 @@ namespace SqlServerStandIn
                     while (i < sql.Length && (char.IsLetterOrDigit(sql[i]) || sql[i] == '_' || sql[i] == '@' || sql[i] == '#' || sql[i] == '$')) i++;
                     list.Add(new Tok(TK.Var, sql.Substring(start, i - start)));
                 }
+                else if (c == '0' && i + 1 < sql.Length && (sql[i + 1] == 'x' || sql[i + 1] == 'X'))
+                {
+                    i += 2;
+                    while (i < sql.Length && Uri.IsHexDigit(sql[i])) i++;
+                    list.Add(new Tok(TK.Num, sql.Substring(start, i - start)));
+                }
                 else if (char.IsDigit(c) || (c == '.' && i + 1 < sql.Length && char.IsDigit(sql[i + 1])))
                 {
                     while (i < sql.Length && (char.IsDigit(sql[i]) || sql[i] == '.')) i++;
@@ -133,7 +144,7 @@ namespace SqlServerStandIn
         {
             var result = new List<List<Tok>>();
             var words = toks.Where(t => t.Kind != TK.WS).ToList();
-            if (words.Count > 1 && words[0].Is("CREATE") && (words[1].Is("PROC") || words[1].Is("PROCEDURE")))
+            if (words.Count > 1 && words[0].Is("CREATE") && (words[1].Is("PROC") || words[1].Is("PROCEDURE") || words[1].Is("FUNCTION")))
             {
                 result.Add(toks);
                 return result;
@@ -152,6 +163,11 @@ namespace SqlServerStandIn
                     continue;
                 }
                 if (depth == 0 && lineStart && LineStarters.Contains(t.Text) && t.Kind == TK.Word && current.Any(x => x.Kind != TK.WS))
+                    Flush(result, ref current);
+                // "DECLARE @v INT SET @v = ... IF @v > 1 EXEC(...)" on one line: SET, IF and EXEC
+                // start a statement after a DECLARE or SET.
+                else if (depth == 0 && t.Kind == TK.Word && (t.Is("SET") || t.Is("IF") || t.Is("EXEC") || t.Is("EXECUTE")) &&
+                         current.FirstOrDefault(x => x.Kind != TK.WS) is Tok head && (head.Is("DECLARE") || head.Is("SET")))
                     Flush(result, ref current);
                 current.Add(t);
             }
@@ -187,6 +203,7 @@ namespace SqlServerStandIn
         {
             ["ISNULL"] = "IFNULL", ["LEN"] = "LENGTH", ["SUBSTRING"] = "SUBSTR",
             ["CHARINDEX"] = "TSQL_CHARINDEX", ["LEFT"] = "TSQL_LEFT", ["RIGHT"] = "TSQL_RIGHT", ["NEWID"] = "TSQL_NEWID",
+            ["QUOTENAME"] = "TSQL_QUOTENAME", ["SERVERPROPERTY"] = "TSQL_SERVERPROPERTY",
         };
 
         private static readonly Dictionary<string, string> SystemVariables = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
@@ -233,6 +250,15 @@ namespace SqlServerStandIn
                 if (t.IsName && NextText(toks, i) == "(" && t.Kind == TK.Word)
                 {
                     if (t.Is("CONVERT") || t.Is("CAST")) { i = Convert(toks, i, output); continue; }
+                    if (t.Is("OBJECT_ID") && toks[NextWord(toks, NextWord(toks, i))].Kind == TK.Str)
+                    {
+                        int arg = NextWord(toks, NextWord(toks, i));
+                        string name = Scope.ObjectName(toks[arg].StrValue).Replace("'", "''");
+                        output.Append("(SELECT id FROM (SELECT rowid AS id FROM sqlite_master WHERE type IN ('table', 'view') AND name = '" + name + "' COLLATE NOCASE " +
+                                      "UNION ALL SELECT 1000000 + rowid FROM __procs WHERE name = '" + name + "') LIMIT 1)");
+                        i = NextWord(toks, arg);
+                        continue;
+                    }
                     if (t.Is("GETDATE")) { output.Append("strftime('%Y-%m-%d %H:%M:%f', 'now', 'localtime')"); i = toks.FindIndex(i, x => x.Text == ")"); continue; }
                     if (Functions.TryGetValue(t.Text, out string fn)) { output.Append(fn); continue; }
                 }
@@ -241,6 +267,7 @@ namespace SqlServerStandIn
                     i = Name(toks, i, output);
                     continue;
                 }
+                if (t.Kind == TK.Num && t.Text.StartsWith("0x", StringComparison.OrdinalIgnoreCase)) { output.Append("X'" + t.Text.Substring(2) + "'"); continue; }
                 if (t.Kind == TK.Sym && t.Text == "+" && IsStringOperand(toks, i)) { output.Append("||"); continue; }
                 if (t.Kind == TK.Var && SystemVariables.TryGetValue(t.Text, out string sysvar)) { output.Append(sysvar); continue; }
                 output.Append(t.Text);
@@ -289,6 +316,13 @@ namespace SqlServerStandIn
             if (parts.Count == 2 && (parts[0].Equals("INFORMATION_SCHEMA", StringComparison.OrdinalIgnoreCase) || parts[0].Equals("sys", StringComparison.OrdinalIgnoreCase)))
             {
                 output.Append(scope.CatalogView(parts[0].ToLowerInvariant() == "sys" ? "sys." + parts[1].ToLowerInvariant() : "INFORMATION_SCHEMA." + parts[1].ToUpperInvariant(), null));
+                return j;
+            }
+            if (parts.Count == 2 && scope.ObjectExists(parts[0] + "." + parts[1]))
+            {
+                output.Append(Quote(parts[0] + "." + parts[1]));
+                int open = NextWord(toks, j);
+                if (open > 0 && toks[open].Text == "(" && NextText(toks, open) == ")") j = NextWord(toks, open);
                 return j;
             }
             if (parts.Count == 1 && toks[i].Kind == TK.Word)
