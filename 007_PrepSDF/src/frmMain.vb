@@ -1696,7 +1696,7 @@ Public Class frmMain
 
             ruta = Path.Combine(Application.StartupPath, "Data\" & ruta)
             dbContent = File.ReadAllLines(ruta)
-            For numLin = 1 To dbContent.Length
+            For numLin = 0 To dbContent.Length - 1
                 dataDb = dbContent(numLin).Split("="c)
 
                 If dataDb(0) = prmName Then

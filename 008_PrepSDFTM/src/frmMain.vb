@@ -864,7 +864,7 @@ Public Class frmMain
 
             strMat = File.ReadAllLines(strPcName)
 
-            For intI = 1 To strMat.Length
+            For intI = 0 To strMat.Length - 1
                 strMat2 = strMat(intI).Split(CChar("="))
                 If strMat2(0) = prmName Then
                     Return strMat2(1)

@@ -3,6 +3,7 @@
 // Statement shapes handled, with the part that sends them:
 //   SELECT ... FROM t [INNER|LEFT JOIN ...] WHERE c = @p            006, 007, 008, 011, 014 (sp_executesql)
 //   SELECT COUNT(*) FROM (SELECT TOP 100 * FROM t ...) T1, TOP n      007, 008 (TOP becomes LIMIT)
+//   SELECT name = CASE ... END (a select item named by assignment)    007, 008
 //   ISNULL(a, b), CASE WHEN ... END, GETDATE(), LEN(), CONVERT(), CAST 007, 008, 013
 //   INSERT INTO t (cols) VALUES (@p0, ...)                         012
 //   UPDATE t SET c = @v WHERE Codigo = @codigo, DELETE ... WHERE     010, 011
@@ -212,9 +213,47 @@ namespace SqlServerStandIn
             ["@@SERVERNAME"] = "'STANDIN'", ["@@SPID"] = "51", ["@@ERROR"] = "0",
         };
 
+        /// <summary>T-SQL's select items "name = expr" become "expr AS name".</summary>
+        private static List<Tok> AliasAssignments(List<Tok> toks)
+        {
+            for (int i = 0; i < toks.Count; i++)
+            {
+                if (!toks[i].Is("SELECT")) continue;
+                int depth = 0, end = toks.Count;
+                for (int j = i + 1; j < toks.Count && end == toks.Count; j++)
+                {
+                    if (toks[j].Text == "(") depth++;
+                    else if (toks[j].Text == ")" && depth-- == 0) end = j;
+                    else if (depth == 0 && (toks[j].Is("FROM") || toks[j].Is("WHERE") || toks[j].Is("UNION") || toks[j].Is("ORDER") || toks[j].Is("GROUP"))) end = j;
+                }
+                var items = Scope.SplitTopLevel(toks.GetRange(i + 1, end - i - 1));
+                if (!items.Any(IsAssignment)) continue;
+                var list = new List<Tok>();
+                foreach (var item in items)
+                {
+                    if (list.Count > 0) list.Add(new Tok(TK.Sym, ","));
+                    if (!IsAssignment(item)) { list.AddRange(item); continue; }
+                    int eq = item.FindIndex(t => t.Text == "=");
+                    list.Add(new Tok(TK.WS, " "));
+                    list.AddRange(item.Skip(eq + 1));
+                    list.AddRange(Lexer.Tokenize(" AS "));
+                    list.Add(item.First(t => t.Kind != TK.WS));
+                    list.Add(new Tok(TK.WS, " "));
+                }
+                toks = toks.Take(i + 1).Concat(list).Concat(toks.Skip(end)).ToList();
+            }
+            return toks;
+        }
+
+        private static bool IsAssignment(List<Tok> item)
+        {
+            var words = item.Where(t => t.Kind != TK.WS).ToList();
+            return words.Count > 2 && words[0].IsName && words[1].Text == "=";
+        }
+
         public string Rewrite(List<Tok> input)
         {
-            var toks = input.ToList();
+            var toks = AliasAssignments(input.ToList());
             var output = new StringBuilder();
             var limits = new Dictionary<int, string>();
             int depth = 0;
