@@ -27,4 +27,33 @@ Public Class clsLorvaLia
 		PrepararPedidosOnline = 21
 	End Enum
 
+	''' <summary>
+	''' The name of an operation, as the capture menu shows it.
+	''' </summary>
+	Public Shared Function DescTipoOpcion(ByVal tipo As TipoOpcion) As String
+		Select Case tipo
+			Case TipoOpcion.Entrada : Return "Entradas"
+			Case TipoOpcion.Inventario : Return "Inventarios"
+			Case TipoOpcion.PedProvedor : Return "Ped.Proveedor"
+			Case TipoOpcion.PedAlmacen : Return "Ped.Almacen"
+			Case TipoOpcion.Etiqueta : Return "Etiquetas"
+			Case TipoOpcion.Traspaso : Return "Traspasos"
+			Case TipoOpcion.CheckPedProvedor : Return "Check Ped.Proveedor"
+			Case TipoOpcion.Sondeos : Return "Sondeos"
+			Case TipoOpcion.Facturacion : Return "Facturacion a Clientes"
+			Case TipoOpcion.Regularizacion : Return "Regularizaciones"
+			Case TipoOpcion.Devolucion : Return "Devoluciones"
+			Case TipoOpcion.Gestion : Return "Gestiones"
+			Case TipoOpcion.Liquidacion : Return "Liquidaciones"
+			Case TipoOpcion.SondeosPlantillas : Return "Sondeos x Plantillas"
+			Case TipoOpcion.Prefactura : Return "Prefacturas"
+			Case TipoOpcion.MovUbicar : Return "Ubicar"
+			Case TipoOpcion.MovReubicar : Return "Reubicar Artículos"
+			Case TipoOpcion.ConsultarUbicar : Return "Consultar Ubicación"
+			Case TipoOpcion.ComprobacionStock : Return "Comprobación de Stock"
+			Case TipoOpcion.PrepararPedidosOnline : Return "Preparar Pedidos"
+		End Select
+		Return tipo.ToString()
+	End Function
+
 End Class

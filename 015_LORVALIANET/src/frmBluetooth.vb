@@ -6,7 +6,7 @@ Public Class frmBluetooth
     Public Sub New()
         MyBase.New()
         InitializeComponent()
-        If (GetOSType2() = OSType.WINDOWSCE) Then
+        If (GetOSType2() = OSType.WinCE) Then
             Me.MinimizeBox = False
             Me.ResumeLayout(False)
 

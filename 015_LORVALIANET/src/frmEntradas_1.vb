@@ -85,7 +85,7 @@ Public Class frmEntradas_1
             End If
 
         Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "LorvaLia.NET")
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "LorvaLia.NET")
             txtProv.Focus()
         Finally
             objProveedor = Nothing

@@ -764,7 +764,7 @@ Public Class frmEntradas_2_Ubic
             Case Chr(13)
                 e.Handled = True
                 ' An empty or zero day means today.
-                If Val(Me.txtDia.Text) = 0 Then Me.txtDia.Text = Format(Day(Now), "00")
+                If Val(Me.txtDia.Text) = 0 Then Me.txtDia.Text = Format(Microsoft.VisualBasic.Day(Now), "00")
                 Me.txtMes.Focus()
         End Select
 

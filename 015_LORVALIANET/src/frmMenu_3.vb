@@ -91,7 +91,7 @@ Public Class frmMenu_3
     End Sub
 
     Private Sub ProcesarEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles _
-        MyBase.KeyPress, cmdAtras.KeyPress, cmdLiquidacion.KeyPress, cmdSondeosPlantillas.KeyPress, cmdPrefactura.KeyPress
+        MyBase.KeyPress, cmdAtras.KeyPress, cmdLiquidacion.KeyPress, cmdSondeosPlantillas.KeyPress, cmdPrefactura.KeyPress, cmdComprobacionStock.KeyPress
 
         If e.KeyChar = ChrW(Keys.Enter) Then
             ' The Tag digit becomes its digit key code: Tag "3" gives 3 + 48 = 51, which is

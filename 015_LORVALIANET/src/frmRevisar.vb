@@ -22,6 +22,10 @@ Public Class frmRevisar
     ''' Must be set before the form loads. Load reads it once to choose the columns and query.
     ''' </summary>
     Public ModoOperacion As clsLorvaLia.TipoOpcion
+    ''' <summary>
+    ''' For MovUbicar: True reviews the placed purchases, False the placed transfers.
+    ''' </summary>
+    Public EsUbicarCompra As Boolean
 
 #Region " CLASS METHODS FOR FORM "
     '
@@ -167,6 +171,64 @@ Public Class frmRevisar
                              " FROM Cap_Facturacion" & _
                              " WHERE Terminal ='" & Replace(Terminal, "'", "''") & _
                              "' ORDER BY Cod_Cliente"
+            Case clsLorvaLia.TipoOpcion.Regularizacion
+                txtCaption.Text = "LorvaLia.NET - Revisar (Regularizaciones)"
+                AgregarColumna("Clave", "Cod_Clave", 40)
+                AgregarColumna("Artículo", "Cod_Articulo", 100)
+                AgregarColumna("Unidades", "Unidades", 50)
+                SelectGrid = "SELECT Cod_Clave, Cod_Articulo, Unidades FROM Cap_Regularizaciones ORDER BY Cod_Clave"
+            Case clsLorvaLia.TipoOpcion.Devolucion
+                txtCaption.Text = "LorvaLia.NET - Revisar (Devoluciones)"
+                AgregarColumna("Artículo", "Cod_Articulo", 100)
+                AgregarColumna("Unidades", "Unidades", 50)
+                SelectGrid = "SELECT Cod_Articulo, Unidades FROM Cap_Devoluciones"
+            Case clsLorvaLia.TipoOpcion.Gestion
+                txtCaption.Text = "LorvaLia.NET - Revisar (Gestiones)"
+                AgregarColumna("Artículo", "Cod_Articulo", 100)
+                AgregarColumna("Unidades", "Unidades", 50)
+                SelectGrid = "SELECT Cod_Articulo, Unidades FROM Cap_Gestiones"
+            Case clsLorvaLia.TipoOpcion.Liquidacion
+                txtCaption.Text = "LorvaLia.NET - Revisar (Liquidaciones)"
+                AgregarColumna("Artículo", "Cod_Articulo", 80)
+                AgregarColumna("Caduca", "Caduca", 80)
+                AgregarColumna("Unidades", "Unidades", 50)
+                SelectGrid = "SELECT Cod_Articulo, Dia || '/' || Mes || '/' || Anio AS Caduca, Unidades FROM Cap_Liquidaciones ORDER BY Cod_Articulo"
+            Case clsLorvaLia.TipoOpcion.SondeosPlantillas
+                txtCaption.Text = "LorvaLia.NET - Revisar (Sondeos x Plantillas)"
+                AgregarColumna("Articulo", "Cod_Articulo", 100)
+                AgregarColumna("Empresa", "Empresa", 50)
+                AgregarColumna("Pvp", "Pvp", 50)
+                AgregarColumna("P", "Prom", 10)
+                SelectGrid = "SELECT Cod_Articulo, Empresa, Pvp, Prom FROM Cap_Sondeos WHERE Cod_Plantilla <> 0 ORDER BY Empresa, Cod_Articulo"
+            Case clsLorvaLia.TipoOpcion.Prefactura
+                txtCaption.Text = "LorvaLia.NET - Revisar (Prefacturas)"
+                AgregarColumna("Artículo", "Cod_Articulo", 100)
+                AgregarColumna("Unidades", "Unidades", 50)
+                SelectGrid = "SELECT Cod_Articulo, Unidades FROM Cap_Prefacturas"
+            ' Placed rows are Ubicar = 1, relocated ones Ubicar = 0. With a linking parameter on,
+            ' only the rows of a purchase (or transfer) are taken, as DESCARGAR takes them.
+            Case clsLorvaLia.TipoOpcion.MovUbicar, clsLorvaLia.TipoOpcion.MovReubicar
+                If ModoOperacion = clsLorvaLia.TipoOpcion.MovReubicar Then
+                    txtCaption.Text = "LorvaLia.NET - Revisar (Reubicar)"
+                    SelectGrid = " WHERE Ubicar = 0"
+                ElseIf EsUbicarCompra Then
+                    txtCaption.Text = "LorvaLia.NET - Revisar (Ubicar Compras)"
+                    SelectGrid = " WHERE Ubicar = 1" & IIf(Val(DevParametros("Cap_UbicarEnlazarCompra")) <> 0, " AND Compra_Codigo > 0", "")
+                Else
+                    txtCaption.Text = "LorvaLia.NET - Revisar (Ubicar Traspasos)"
+                    SelectGrid = " WHERE Ubicar = 1" & IIf(Val(DevParametros("Cap_UbicarEnlazarTraspaso")) <> 0, " AND Traspaso_Codigo > 0", "")
+                End If
+                AgregarColumna("Destino", "Destino", 80)
+                AgregarColumna("Artículo", "Cod_Articulo", 80)
+                AgregarColumna("Unidades", "Unidades", 50)
+                SelectGrid = "SELECT DstUbic1 || '.' || DstUbic2 || '.' || DstUbic3 || '.' || DstUbic4 || '.' || DstUbic5 AS Destino, Cod_Articulo, Unidades" & _
+                             " FROM Cap_MovUbicaciones" & SelectGrid & " ORDER BY Orden"
+            Case clsLorvaLia.TipoOpcion.PrepararPedidosOnline
+                txtCaption.Text = "LorvaLia.NET - Revisar (Preparar Pedidos)"
+                AgregarColumna("Pedido", "Cod_Pedido", 60)
+                AgregarColumna("Artículo", "Cod_Articulo", 100)
+                AgregarColumna("Unidades", "Unidades", 50)
+                SelectGrid = "SELECT Cod_Pedido, Cod_Articulo, Unidades FROM Cap_PrepararPedido_Online ORDER BY Cod_Pedido"
         End Select
 
         ' RECUPERAR ARTICULOS DE LA B.D.
@@ -174,7 +236,8 @@ Public Class frmRevisar
             '
             If SelectGrid <> String.Empty Then
                 '
-                Dim dt As DataTable = modMain.conAlrivan.ExecuteQuery(SelectGrid)
+                Dim dt As New DataTable
+                Call New System.Data.SQLite.SQLiteDataAdapter(SelectGrid, modMain.conAlrivan).Fill(dt)
                 '
                 Me.DataGrid1.RowHeadersVisible = False
                 ' MappingName must match dt.TableName, or the grid drops the styled columns.
@@ -188,7 +251,7 @@ Public Class frmRevisar
 
             End If
 
-        Catch ex As Alrivan.SQLite.SQLiteException
+        Catch ex As System.Data.SQLite.SQLiteException
             ' Only SQLiteException is caught here, so CloseDatabase below still runs after a query
             ' error.
             MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia:Load")

@@ -15,7 +15,8 @@ Module modMain
     Dim mutexHandle As IntPtr
     Private Declare Function PlaySoundW Lib "coredll.dll" Alias "PlaySoundW" (ByVal File As String, ByVal hMod As Int32, ByVal Flag As Int32) As Boolean
     Public Declare Function SetForegroundWindow Lib "coredll.dll" (ByVal hWnd As IntPtr) As Boolean
-    Public Declare Function FindWindow Lib "coredll.dll" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    ' The class name is always NULL; a String Nothing cannot be passed through Mono's Declare marshalling.
+    Public Declare Function FindWindow Lib "coredll.dll" (ByVal lpClassName As IntPtr, ByVal lpWindowName As String) As IntPtr
 
     Public Declare Function CreateMutex Lib "coredll.dll" (ByVal Attr As IntPtr, ByVal Own As Boolean, ByVal Name As String) As IntPtr
     Public Declare Function ReleaseMutex Lib "coredll.dll" (ByVal hMutex As IntPtr) As Boolean
@@ -56,19 +57,18 @@ Module modMain
                 ReleaseMutex(mutexHandle)
                 Application.Exit()
             Else
-                AppPath = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+                ' On the device CodeBase is a plain path; elsewhere it is a file:/// URL.
+                AppPath = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase.Replace("file:///", "/"))
                 If Not Directory.Exists(AppPath) Then
                     MsgBox("No se ha podido localizar el App.Path", MsgBoxStyle.Critical, "¡ Atención !")
                     ReleaseMutex(mutexHandle)
                     Application.Exit()
+                    Exit Sub
                 End If
-                Dim p As String() = AppPath.Split("\"c)
-                ' Keeps only the first folder under the root, and every later path puts "\" back
-                ' in front of it. For example, "\Flash\Alrivan\LorvaLia.NET" splits into "",
-                ' "Flash", "Alrivan" and "LorvaLia.NET", so AppPath becomes "Flash". The path
-                ' needs at least two levels or p(1) is out of range.
-                AppPath = p(1)
-                p = Nothing
+                ' Keeps the folder that holds Alrivan\LorvaLia.NET, and every later path puts "\"
+                ' back in front of it. For example, "\Flash\Alrivan\LorvaLia.NET" gives "Flash";
+                ' "/tmp/x/Alrivan/LorvaLia.NET" gives "/tmp/x", whose paths stay absolute.
+                AppPath = Path.GetDirectoryName(Path.GetDirectoryName(AppPath)).TrimStart("\"c)
                 Try
                     ' File from old version is still on device so delete it.
                     DeleteOldFiles()

@@ -1,0 +1,71 @@
+Imports System.Data.SQLite
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Text.RegularExpressions
+
+' A handheld as the tests lay it out: a folder like the device's (<X>/Alrivan/LorvaLia.NET with
+' the program, <X>/Alrivan/AlrivanMST.db3), whose master database 007_PrepSDF makes once from
+' examples/PrepSDF/Gestion.sql on the SQL Server stand-in.
+Public Module Handheld
+
+    Private master As String
+
+    ''' <summary>The AlrivanMST.db3 that PrepSDF.exe writes, made on first use.</summary>
+    Public Function MasterDatabase() As String
+        If master IsNot Nothing Then Return master
+        Const Key As String = "00112233445566778899AABBCCDDEEFF"
+        Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim program As String = Path.Combine(Path.GetTempPath(), "prepsdf" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(program, "Data"))
+        Directory.CreateDirectory(Path.Combine(program, "eanchkprov"))
+        For Each f As String In Directory.GetFiles(Path.Combine(bin, "../../../../007_PrepSDF/src/bin/Debug"))
+            File.Copy(f, Path.Combine(program, Path.GetFileName(f)))
+        Next
+        Dim config As String = Path.Combine(program, "PrepSDF.exe.config")
+        File.WriteAllText(config, File.ReadAllText(config).Replace("key=""CryptoKey"" value=""""", "key=""CryptoKey"" value=""" & Key & """"))
+        Dim script As String = File.ReadAllText(Path.Combine(bin, "../../../../examples/PrepSDF/Gestion.sql"))
+        Dim database As String = StandIn.NewDatabase("Gestion", Regex.Split(script, "^\s*GO\s*$", RegexOptions.Multiline).Where(Function(b) b.Trim() <> "").ToArray())
+        Dim crypto As New BelbeVex.clsCrypto
+        File.WriteAllText(Path.Combine(program, "connect.ini"), "[AlrivanGEST]" & vbCrLf & "Servidor=" & StandIn.Server & vbCrLf & "BaseDatos=" & database & vbCrLf &
+                          "Usuario=" & crypto.EncryptStr(StandIn.User, Key) & vbCrLf & "Password=" & crypto.EncryptStr(StandIn.Password, Key) & vbCrLf)
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", Path.Combine(program, "PrepSDF.exe") & " emp:1 alm:1 inv:5") With {.UseShellExecute = False, .WorkingDirectory = program})
+            p.WaitForExit(120000)
+        End Using
+        master = Path.Combine(program, "Data", "AlrivanMST.db3")
+        Return master
+    End Function
+
+    ''' <summary>A new device: the program folder and a copy of the master database. Returns the
+    ''' folder that holds Alrivan.</summary>
+    Public Function NewDevice() As String
+        Dim root As String = Path.Combine(Path.GetTempPath(), "handheld" & Guid.NewGuid().ToString("N"), "Flash")
+        Dim program As String = Path.Combine(root, "Alrivan", "LorvaLia.NET")
+        Directory.CreateDirectory(program)
+        For Each f As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../015_LORVALIANET/src/bin/Debug"))
+            File.Copy(f, Path.Combine(program, Path.GetFileName(f)))
+        Next
+        File.Copy(MasterDatabase(), Path.Combine(root, "Alrivan", "AlrivanMST.db3"))
+        Return root
+    End Function
+
+    Public Sub Exec(file As String, sql As String)
+        Using c As New SQLiteConnection("Data Source=" & file)
+            c.Open()
+            Call New SQLiteCommand(sql, c).ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>The rows of a query as "a b|c d".</summary>
+    Public Function Rows(file As String, sql As String) As String
+        Using c As New SQLiteConnection("Data Source=" & file)
+            c.Open()
+            Dim text As New List(Of String)
+            Using r As SQLiteDataReader = New SQLiteCommand(sql, c).ExecuteReader()
+                While r.Read()
+                    text.Add(String.Join(" ", Enumerable.Range(0, r.FieldCount).Select(Function(i) Convert.ToString(r(i), Globalization.CultureInfo.InvariantCulture))))
+                End While
+            End Using
+            Return String.Join("|", text)
+        End Using
+    End Function
+End Module

@@ -1,0 +1,84 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports Xunit
+
+' modMain.Main as the device runs it: the program started with Mono on a newly laid-out folder,
+' its windows looked for with xdotool on the display the tests run on.
+Public Class StartTests
+    Implements IDisposable
+
+    Private ReadOnly root As String = NewDevice()
+    Private ReadOnly started As New List(Of Process)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each p As Process In started
+            If Not p.HasExited Then p.Kill()
+            p.WaitForExit()
+        Next
+        Directory.Delete(Path.GetDirectoryName(root), True)
+    End Sub
+
+    Private Function Start(Optional battery As Integer = 80) As Process
+        Dim info As New ProcessStartInfo("mono", Path.Combine(root, "Alrivan", "LorvaLia.NET", "LORVALIANET.exe")) With {.UseShellExecute = False, .WorkingDirectory = Path.GetTempPath()}
+        info.EnvironmentVariables("VELRARA_BATTERY") = battery.ToString()
+        info.EnvironmentVariables("TMPDIR") = root
+        Dim p As Process = Process.Start(info)
+        started.Add(p)
+        Return p
+    End Function
+
+    ''' <summary>The names of the process's windows once one is named <paramref name="name"/>
+    ''' (empty if none appears within a minute).</summary>
+    Private Shared Function WaitForWindow(p As Process, name As String) As String()
+        For i As Integer = 1 To 120
+            Using search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --pid " & p.Id & " --name . getwindowname %@") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+                Dim names As String() = search.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                search.WaitForExit()
+                If names.Contains(name) Then Return names
+            End Using
+            If p.HasExited Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Return {}
+    End Function
+
+    <Fact>
+    Public Sub NewDevice_CreatesTheCaptureDatabaseWritesTheModelAndShowsTheMenuItsParametersAllow()
+        ' Cap_OpcionesOcultar hides the options whose bits it sets: 1 is ENTRADAS.
+        Exec(Path.Combine(root, "Alrivan", "AlrivanMST.db3"), "INSERT INTO Empresas_Parametros (Id, Prm_Nombre, ValorDefecto) VALUES (90, 'Cap_OpcionesOcultar', '1')")
+
+        Dim names As String() = WaitForWindow(Start(), "frmMenu")
+
+        Assert.Contains("1. INVENTARIO", names)
+        Assert.DoesNotContain(names, Function(n) n.EndsWith("ENTRADAS"))
+        Assert.Equal("Cap_Devoluciones Cap_Entradas Cap_Etiquetas Cap_Facturacion Cap_Gestiones Cap_Inventarios Cap_Liquidaciones Cap_MovUbicaciones " &
+                     "Cap_PedAlmacen Cap_PedProveedores Cap_PedProveedores_Chk Cap_Prefacturas Cap_PrepararPedido_Online Cap_Regularizaciones Cap_Sondeos Cap_Traspasos",
+                     Rows(Path.Combine(root, "Alrivan", "LorvaLia.db3"), "SELECT name FROM sqlite_master WHERE type = 'table' AND name LIKE 'Cap%' ORDER BY name").Replace("|", " "))
+        Dim model As String() = File.ReadAllLines(Path.Combine(root, "Alrivan", "model.txt"))
+        Assert.Equal(3, model.Length)
+        Assert.Equal(root, model(2))
+    End Sub
+
+    <Fact>
+    Public Sub SecondStart_WhileTheFirstRuns_Exits()
+        Dim first As Process = Start()
+        Assert.NotEmpty(WaitForWindow(first, "frmMenu"))
+
+        Dim second As Process = Start()
+
+        Assert.True(second.WaitForExit(30000))
+        Assert.False(first.HasExited)
+    End Sub
+
+    ' A device with serial.txt has been started before, and needs its licencia.txt; a battery
+    ' below 10 % quits. Either way the capture database is not made.
+    <Theory>
+    <InlineData(True, 80, "LorvaLia.NET")>
+    <InlineData(False, 5, "¡¡¡ Atención !!!")>
+    Public Sub Start_StopsAtItsMessage(serial As Boolean, battery As Integer, caption As String)
+        If serial Then File.WriteAllText(Path.Combine(root, "Alrivan", "LorvaLia.NET", "serial.txt"), "PDA-0042")
+
+        Assert.NotEmpty(WaitForWindow(Start(battery), caption))
+        Assert.False(File.Exists(Path.Combine(root, "Alrivan", "LorvaLia.db3")))
+    End Sub
+End Class
