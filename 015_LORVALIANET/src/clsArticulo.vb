@@ -203,7 +203,7 @@ Public Class clsArticulo
                     Dim EsTipo3 As Boolean
                     ' A '-' in the second character removes the first two characters and keeps the
                     ' code from being decoded as a scale label.
-                    If ean.Substring(1, 1) = "-" Then
+                    If Mid(ean, 2, 1) = "-" Then
                         ean = ean.Substring(2)
                         EsTipo3 = True
                     Else
@@ -369,7 +369,7 @@ Public Class clsArticulo
                 If ean.Length > 6 Or Not IsNumeric(ean) Or Left(ean, 1) = "-" Then
                 Try
                     Dim EsTipo3 As Boolean
-                        If ean.Substring(1, 1) = "-" Then
+                        If Mid(ean, 2, 1) = "-" Then
                             ean = ean.Substring(2)
                             EsTipo3 = True
                         Else

@@ -548,10 +548,10 @@ Public Class frmInventarioUbic
 
         strCod = Split(strData, ".")
         If txtUbicacion.txtCompo_0.Enabled Then txtUbicacion.txtCompo_0.Text = strCod(0)
-        If txtUbicacion.txtCompo_1.Enabled Then txtUbicacion.txtCompo_1.Text = strCod(1)
-        If txtUbicacion.txtCompo_2.Enabled Then txtUbicacion.txtCompo_2.Text = strCod(2)
-        If txtUbicacion.txtCompo_3.Enabled Then txtUbicacion.txtCompo_3.Text = strCod(3)
-        If txtUbicacion.txtCompo_4.Enabled Then txtUbicacion.txtCompo_4.Text = strCod(4)
+        If txtUbicacion.txtCompo_1.Enabled And strCod.Length > 1 Then txtUbicacion.txtCompo_1.Text = strCod(1)
+        If txtUbicacion.txtCompo_2.Enabled And strCod.Length > 2 Then txtUbicacion.txtCompo_2.Text = strCod(2)
+        If txtUbicacion.txtCompo_3.Enabled And strCod.Length > 3 Then txtUbicacion.txtCompo_3.Text = strCod(3)
+        If txtUbicacion.txtCompo_4.Enabled And strCod.Length > 4 Then txtUbicacion.txtCompo_4.Text = strCod(4)
 
         If ValidarUbic() Then
             mblnChangeUbic = True

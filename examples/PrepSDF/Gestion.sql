@@ -18,7 +18,12 @@ INSERT INTO Empresas_Parametros VALUES (6, 'Cap_TarifaPvpCapturador', 2, 0, 1, 0
 INSERT INTO Empresas_Parametros VALUES (7, 'Cap_TarifaPromCapturador', 2, 0, 1, 0, '0', 0, 0, 0, 0);
 INSERT INTO Empresas_Parametros VALUES (8, 'Cap_CargarStockAlmacenes', 2, 0, 1, 0, '', 0, 0, 0, 0);
 INSERT INTO Empresas_Parametros VALUES (9, 'Cap_UbicarEnlazarCompra', 2, 1, 1, 0, '0', 0, 0, 0, 0);
-INSERT INTO Empresas_Parametros VALUES (10, 'Cap_UbicarEnlazarTraspaso', 2, 1, 1, 0, '0', 0, 0, 0, 0)
+INSERT INTO Empresas_Parametros VALUES (10, 'Cap_UbicarEnlazarTraspaso', 2, 1, 1, 0, '0', 0, 0, 0, 0);
+INSERT INTO Empresas_Parametros VALUES (11, 'Cap_TraspLecturaEANPedidoAlm', 2, 1, 1, 0, '0', 0, 0, 0, 0);
+INSERT INTO Empresas_Parametros VALUES (12, 'Reg_LimiteMaxUnd', 2, 0, 1, 0, '999', 0, 0, 0, 0);
+INSERT INTO Empresas_Parametros VALUES (13, 'Cap_OpcionesOcultar', 2, 0, 1, 0, '0', 0, 0, 0, 0);
+INSERT INTO Empresas_Parametros VALUES (14, 'Cap_MetodoDevoluciones', 2, 0, 1, 0, '0', 0, 0, 0, 0);
+INSERT INTO Empresas_Parametros VALUES (15, 'Cap_OpcArticulosBloqCompra', 2, 1, 1, 0, '0', 0, 0, 0, 0)
 GO
 CREATE TABLE Empresas_Parametros_Valores (Cod_Empresa int NOT NULL, IdPrm int NOT NULL, Valor varchar(50))
 GO

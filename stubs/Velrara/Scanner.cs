@@ -46,7 +46,8 @@ namespace velrara.datacapture
         public static int Scan(string barcode)
         {
             Laser[] enabled;
-            lock (live) enabled = live.Where(l => l.ScannerEnabled).ToArray();
+            // The scanner of a screen that has been closed and disposed takes no more reads.
+            lock (live) enabled = live.Where(l => l.ScannerEnabled && !(l.GoodReadEvent?.Target is Control c && c.IsDisposed)).ToArray();
             foreach (Laser laser in enabled)
             {
                 laser.engine.BarcodeDataAsText = barcode;

@@ -69,3 +69,45 @@ Public Module Handheld
         End Using
     End Function
 End Module
+
+' In this process: the device as modMain.Main leaves it before the menu, and its screens driven
+' from the X keyboard (xdotool) as the user types.
+Public Module Screens
+
+    ''' <summary>A new device with AppPath, both connections and LorvaLia.db3 as Main sets
+    ''' them. Returns the folder that holds Alrivan.</summary>
+    Public Function OpenDevice() As String
+        Dim root As String = NewDevice()
+        LORVALIA.NET.modMain.AppPath = root
+        LORVALIA.NET.modMain.conAlrivan = New SQLiteConnection With {.ConnectionString = "Data Source=\" & root & "\Alrivan\LorvaLia.db3"}
+        Dim db As New LORVALIA.NET.clsDataBase
+        db.CrearDatabase() : db.UpdateDatabase()
+        LORVALIA.NET.modMain.conAlrivanM = New SQLiteConnection With {.ConnectionString = "Data Source=\" & root & "\Alrivan\AlrivanMST.db3"}
+        Return root
+    End Function
+
+    Public Function Shown(Of T As Windows.Forms.Form)(form As T) As T
+        form.Show()
+        Pump()
+        Keys(form)
+        Return form
+    End Function
+
+    ''' <summary>Typed into the form: plain text as typed, "{Return}", "{Tab}", "{F1}"… as keys.</summary>
+    Public Sub Keys(form As Windows.Forms.Form, ParamArray input As String())
+        For Each piece As String In If(input.Length = 0, {""}, input)
+            Dim action As String = If(piece = "", "", If(piece.StartsWith("{"), "key " & piece.Trim("{"c, "}"c), "type --delay 5 '" & piece & "'"))
+            Using p As Process = Process.Start(New ProcessStartInfo("xdotool", "windowfocus --sync " & form.Handle.ToInt64() & " " & action) With {.UseShellExecute = False})
+                p.WaitForExit()
+            End Using
+            Pump()
+        Next
+    End Sub
+
+    Public Sub Pump()
+        For i As Integer = 1 To 30
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+    End Sub
+End Module

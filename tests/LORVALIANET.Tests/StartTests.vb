@@ -45,7 +45,7 @@ Public Class StartTests
     <Fact>
     Public Sub NewDevice_CreatesTheCaptureDatabaseWritesTheModelAndShowsTheMenuItsParametersAllow()
         ' Cap_OpcionesOcultar hides the options whose bits it sets: 1 is ENTRADAS.
-        Exec(Path.Combine(root, "Alrivan", "AlrivanMST.db3"), "INSERT INTO Empresas_Parametros (Id, Prm_Nombre, ValorDefecto) VALUES (90, 'Cap_OpcionesOcultar', '1')")
+        Exec(Path.Combine(root, "Alrivan", "AlrivanMST.db3"), "UPDATE Empresas_Parametros SET ValorDefecto = '1' WHERE Prm_Nombre = 'Cap_OpcionesOcultar'")
 
         Dim names As String() = WaitForWindow(Start(), "frmMenu")
 

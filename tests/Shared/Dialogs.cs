@@ -14,12 +14,16 @@ public static class Dialogs
     private static readonly Queue<Action<Form>> answers = new Queue<Action<Form>>();
     private static readonly HashSet<Form> handled = new HashSet<Form>();
     private static Timer timer;
+    private static System.Threading.Thread timerThread;
 
+    /// <summary>Queues answers; with none, just starts answering (with OK) on this thread.</summary>
     public static void Answer(params Action<Form>[] steps)
     {
         foreach (Action<Form> step in steps) answers.Enqueue(step);
-        if (timer == null)
+        if (timer == null || timerThread != System.Threading.Thread.CurrentThread)
         {
+            timer?.Dispose();
+            timerThread = System.Threading.Thread.CurrentThread;
             timer = new Timer { Interval = 50 };
             timer.Tick += (s, e) => Check();
             timer.Start();
@@ -48,7 +52,10 @@ public static class Dialogs
             if (!f.Modal || !f.Visible || handled.Contains(f)) continue;
             handled.Add(f);
             Seen.Add(Message(f));
-            (answers.Count > 0 ? answers.Dequeue() : Result(DialogResult.OK))(f);
+            Action<Form> step = answers.Count > 0 ? answers.Dequeue() : Result(DialogResult.OK);
+            // Run from the window's own loop, not this tick, so that the windows a step opens
+            // are answered too.
+            f.BeginInvoke(new Action(() => step(f)));
         }
     }
 }
