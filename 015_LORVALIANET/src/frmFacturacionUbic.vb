@@ -477,6 +477,15 @@ Public Class frmFacturacionUbic
 
                 If Me.txtArtCodigo.Text <> Nothing And (Me.txtBultos.Text <> Nothing Or Me.txtUnidades.Text <> Nothing) Then
 
+                    ' As in frmFacturacion, an order number of more than 10 digits is refused.
+                    If Len(txtCodPedido.Text) = 13 AndAlso Len(DevCodigoPedido(txtCodPedido.Text)) > 10 Then
+                        MsgBox("Código de barras de Pedido incorrecto", MsgBoxStyle.Information, "LorvaLia.NET")
+                        txtCodPedido.Text = ""
+                        BorrarPantalla()
+                        txtCodPedido.Focus()
+                        Exit Sub
+                    End If
+
                     Try
 
                         If txtBultos.Text = Nothing Then

@@ -6,6 +6,7 @@ Public Class frmPrefacturas
     Dim strNSerial As String
 
     Dim mblnEvitarCodBarrasContinuos As Boolean
+    Dim mstrCodBarraAnterior As String
 
     Dim clsArt As New clsArticulo
     Dim clsMed As New clsUMedida
@@ -22,13 +23,15 @@ Public Class frmPrefacturas
             ' Cleared first so that any early exit or exception leaves units entry blocked.
             bolArtValido = False
 
-            If mblnEvitarCodBarrasContinuos Then
+            If mblnEvitarCodBarrasContinuos And mstrCodBarraAnterior = txtArtCodigo.Text.Trim Then
                 SonidoLecturaError()
+                mstrCodBarraAnterior = ""
                 MsgBox("Error de lectura. Por favor, repita la captura.", MsgBoxStyle.Critical, "LorvaLia.NET")
                 txtArtCodigo.Text = ""
                 txtArtCodigo.Focus()
                 Exit Sub
             End If
+            mstrCodBarraAnterior = txtArtCodigo.Text.Trim
 
             If clsArt.Cargar(txtArtCodigo.Text.Trim) Then
 
@@ -204,7 +207,7 @@ Public Class frmPrefacturas
         txtArtCodigo.Focus()
     End Sub
 
-    Private Sub cmdSalir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdSalir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSalir.Click
         Close()
     End Sub
 

@@ -23,7 +23,8 @@ INSERT INTO Empresas_Parametros VALUES (11, 'Cap_TraspLecturaEANPedidoAlm', 2, 1
 INSERT INTO Empresas_Parametros VALUES (12, 'Reg_LimiteMaxUnd', 2, 0, 1, 0, '999', 0, 0, 0, 0);
 INSERT INTO Empresas_Parametros VALUES (13, 'Cap_OpcionesOcultar', 2, 0, 1, 0, '0', 0, 0, 0, 0);
 INSERT INTO Empresas_Parametros VALUES (14, 'Cap_MetodoDevoluciones', 2, 0, 1, 0, '0', 0, 0, 0, 0);
-INSERT INTO Empresas_Parametros VALUES (15, 'Cap_OpcArticulosBloqCompra', 2, 1, 1, 0, '0', 0, 0, 0, 0)
+INSERT INTO Empresas_Parametros VALUES (15, 'Cap_OpcArticulosBloqCompra', 2, 1, 1, 0, '0', 0, 0, 0, 0);
+INSERT INTO Empresas_Parametros VALUES (16, 'Cap_ModoFocusUbicar', 2, 0, 1, 0, '1', 0, 0, 0, 0)
 GO
 CREATE TABLE Empresas_Parametros_Valores (Cod_Empresa int NOT NULL, IdPrm int NOT NULL, Valor varchar(50))
 GO

@@ -35,7 +35,7 @@ Public Class CaptureTests
         Dim f As frmEntradas_1 = Shown(New frmEntradas_1)
         Dialogs.Answer(Sub(lines) Keys(lines, "1001", "{Return}", "31", "{Return}", "12", "{Return}", "2027", "{Return}", "6", "{Return}", "{Escape}"),
                        Dialogs.Result(DialogResult.Yes))
-        Keys(f, "9001", "{Return}", "401", "{Return}", "S")
+        Keys(f, "9001", "{Return}", "401", "{Return}", "5")
 
         Assert.Equal({"LorvaLia.NET - ENTRADAS", "¿Fin de la Entrada?"}, Dialogs.Seen)
         Assert.Equal("PDA-0042 401 9001 1001 0 6 . 31/12/2027 0 False", Rows(capture, "SELECT Terminal, Cod_Proveedor, DocumentoSTR, Cod_Articulo, Bultos, Unidades, Lote, Caducidad, SinCargo, EsRef FROM Cap_Entradas"))
@@ -54,7 +54,7 @@ Public Class CaptureTests
     Public Sub Inventario_SavesTheSignedUnitsOfTheReadArticle_AndAOneCharacterCodeIsUnknown()
         Dim f As frmInventario = Shown(New frmInventario)
         Assert.Equal(1, Laser.Scan("8410000000011"))
-        Keys(f, "4", "{Tab}", "{Return}", "A", "{Return}")
+        Keys(f, "4", "{Tab}", "{Return}", "a", "{Return}")
 
         Assert.Equal("EL ARTÍCULO NO EXISTE", f.lblArtNombre.Text)
         Assert.Equal("PDA-0042 8410000000011 0 -4 1001", Rows(capture, "SELECT Terminal, Cod_Articulo, Bultos, Unidades, Cod_Interno FROM Cap_Inventarios"))

@@ -97,6 +97,9 @@ Public Module Screens
     Public Sub Keys(form As Windows.Forms.Form, ParamArray input As String())
         For Each piece As String In If(input.Length = 0, {""}, input)
             Dim action As String = If(piece = "", "", If(piece.StartsWith("{"), "key " & piece.Trim("{"c, "}"c), "type --delay 5 '" & piece & "'"))
+            ' As Windows does when a window comes back from a message box or another screen
+            ' (Mono leaves nothing focused): focus returns to its active control.
+            If form.ActiveControl IsNot Nothing AndAlso Not form.ActiveControl.Focused Then form.ActiveControl.Focus()
             Using p As Process = Process.Start(New ProcessStartInfo("xdotool", "windowfocus --sync " & form.Handle.ToInt64() & " " & action) With {.UseShellExecute = False})
                 p.WaitForExit()
             End Using
