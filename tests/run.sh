@@ -13,6 +13,9 @@ ldbdata=$(mktemp -d)
 ldbport=$(bash stubs/SqlServer/start.sh $((port + 1)) "$ldbdata" stubs/SqlLocalDb/logins.txt) || { echo "0 passed, 1 failed"; exit 1; }
 trap 'kill $(cat "$sqldata/server.pid") $(cat "$ldbdata/server.pid") 2>/dev/null' EXIT
 export SQLSTANDIN="127.0.0.1,$port" SQLLOCALDB_SERVER="127.0.0.1,$ldbport"
+# The label printer's port (stubs/Printer): a pseudo-terminal opened as a serial port.
+mkdir -p stubs/Printer/bin && gcc -shared -fPIC -O2 -o stubs/Printer/bin/libptymodem.so stubs/Printer/ptymodem.c -ldl || { echo "0 passed, 1 failed"; exit 1; }
+export LD_PRELOAD=$PWD/stubs/Printer/bin/libptymodem.so
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 out=$(mktemp -d)
 for dll in tests/*/bin/Debug/*.Tests.dll; do

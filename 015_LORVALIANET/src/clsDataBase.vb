@@ -14,6 +14,23 @@ Public Class clsDataBase
 
 
     ''' <summary>
+    ''' The lines of pro-formas prepared on the device (Prefactura.Lineas.GuardarCaptura): Pedido
+    ''' holds the units served.
+    ''' </summary>
+    Private Const CrearCapPrefacturasClientes As String = "CREATE TABLE IF NOT EXISTS [Cap_Prefacturas_Clientes] (" & _
+        " [Terminal] TEXT (15) NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Terminal] DEFAULT ('')," & _
+        " [Codigo] INTEGER NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Codigo] DEFAULT (0)," & _
+        " [Num_Linea] INTEGER NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Num_Linea] DEFAULT (0)," & _
+        " [Cod_Articulo] INTEGER NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Cod_Articulo] DEFAULT (0)," & _
+        " [Pedido] [money] NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Pedido] DEFAULT (0)," & _
+        " [Ubic1] [nvarchar] (5) NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Ubic1] DEFAULT ('')," & _
+        " [Ubic2] [nvarchar] (5) NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Ubic2] DEFAULT ('')," & _
+        " [Ubic3] [nvarchar] (5) NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Ubic3] DEFAULT ('')," & _
+        " [Ubic4] [nvarchar] (5) NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Ubic4] DEFAULT ('')," & _
+        " [Ubic5] [nvarchar] (5) NOT NULL CONSTRAINT [DF_Cap_Prefacturas_Clientes_Ubic5] DEFAULT ('')," & _
+        " [Orden] INTEGER PRIMARY KEY AUTOINCREMENT)"
+
+    ''' <summary>
     ''' Builds an empty database with every capture table at its current schema. Returns True only
     ''' when all tables were created. Each table carries the Terminal code and an Orden key. This
     ''' must stay in step with UpdateDatabase.
@@ -259,6 +276,9 @@ Public Class clsDataBase
             cmd.CommandText = SQL
             cmd.ExecuteNonQuery()
 
+            cmd.CommandText = CrearCapPrefacturasClientes
+            cmd.ExecuteNonQuery()
+
             CrearDatabase = True
 
         Catch ex As SQLiteException
@@ -281,8 +301,8 @@ Public Class clsDataBase
     ''' Brings an existing file up to the schema that CrearDatabase builds. Cap_PedAlmacen,
     ''' Cap_Sondeos, Cap_Entradas, Cap_Inventarios, Cap_PedProveedores, Cap_Traspasos and
     ''' Cap_Facturacion are read with SELECT, so they must already exist. Cap_Regularizaciones,
-    ''' Cap_Devoluciones, Cap_Gestiones, Cap_Liquidaciones, Cap_MovUbicaciones and
-    ''' Cap_PrepararPedido_Online are created if missing. Cap_Etiquetas and Cap_PedProveedores_Chk
+    ''' Cap_Devoluciones, Cap_Gestiones, Cap_Liquidaciones, Cap_MovUbicaciones,
+    ''' Cap_PrepararPedido_Online and Cap_Prefacturas_Clientes are created if missing. Cap_Etiquetas and Cap_PedProveedores_Chk
     ''' are not touched. Every step checks before changing anything, so the method can run on each
     ''' start. There is no error handling here, so a failing statement propagates to the caller. Any
     ''' column added here must also be in the matching CREATE TABLE in CrearDatabase, and the
@@ -407,6 +427,8 @@ Public Class clsDataBase
         SQL = SQL & "[EsBal] [tinyint] NOT NULL CONSTRAINT [DF_Cap_PrepararPedido_Online_EsBal] DEFAULT (0), "
         SQL = SQL & "[EANBalanza] TEXT (40) NOT NULL CONSTRAINT [DF_Cap_PrepararPedido_Online_EANBalanza] DEFAULT (''))"
         objCommand = New SQLiteCommand(SQL, conAlrivan)
+        objCommand.ExecuteNonQuery()
+        objCommand.CommandText = CrearCapPrefacturasClientes
         objCommand.ExecuteNonQuery()
 
         ' NuevoEAN is checked and added before Cod_Plantilla, matching their order at the end of

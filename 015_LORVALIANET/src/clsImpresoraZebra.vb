@@ -277,6 +277,8 @@ Public Class clsImpresoraZebra
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Exception")
             End Try
+            ' The port is released, so that the next label can open it.
+            FinalizarImpresion()
         End If
 
         Cursor.Current = Cursors.Default 'Quito el cursor de modo espera

@@ -52,7 +52,7 @@ Public Class StartTests
         Assert.Contains("1. INVENTARIO", names)
         Assert.DoesNotContain(names, Function(n) n.EndsWith("ENTRADAS"))
         Assert.Equal("Cap_Devoluciones Cap_Entradas Cap_Etiquetas Cap_Facturacion Cap_Gestiones Cap_Inventarios Cap_Liquidaciones Cap_MovUbicaciones " &
-                     "Cap_PedAlmacen Cap_PedProveedores Cap_PedProveedores_Chk Cap_Prefacturas Cap_PrepararPedido_Online Cap_Regularizaciones Cap_Sondeos Cap_Traspasos",
+                     "Cap_PedAlmacen Cap_PedProveedores Cap_PedProveedores_Chk Cap_Prefacturas Cap_Prefacturas_Clientes Cap_PrepararPedido_Online Cap_Regularizaciones Cap_Sondeos Cap_Traspasos",
                      Rows(Path.Combine(root, "Alrivan", "LorvaLia.db3"), "SELECT name FROM sqlite_master WHERE type = 'table' AND name LIKE 'Cap%' ORDER BY name").Replace("|", " "))
         Dim model As String() = File.ReadAllLines(Path.Combine(root, "Alrivan", "model.txt"))
         Assert.Equal(3, model.Length)
