@@ -75,6 +75,10 @@ namespace DorveTix
 
 		protected override void OnStop()
 		{
+			OrganizadorTareas.Shutdown();
+			// Nothing else was started when OnStart stopped at the licence check.
+			if (channel == null)
+				return;
 			ChannelServices.UnregisterChannel(channel);
 			shutdownEvent.Set();
 			thread.Join(5000);

@@ -226,16 +226,16 @@ namespace DorveTix
 
         public void PrintInfo()
         {
-            foreach (string group in Scheduler.JobGroupNames)
+            foreach (string group in Scheduler.GetJobGroupNames())
             {
                 // enumerate each job in group
-                foreach (string name in Scheduler.GetJobNames(group))
+                foreach (JobKey name in Scheduler.GetJobKeys(Quartz.Impl.Matchers.GroupMatcher<JobKey>.GroupEquals(group)))
                 {
-                    Trigger[] myTrigs = Scheduler.GetTriggersOfJob(name, group);
+                    IList<ITrigger> myTrigs = Scheduler.GetTriggersOfJob(name);
 
                     // Assumes every job has at least one trigger; an unscheduled job would throw
                     // here.
-                    DateTime? utl = myTrigs[0].GetNextFireTimeUtc();
+                    DateTimeOffset? utl = myTrigs[0].GetNextFireTimeUtc();
 
                     Console.WriteLine("Job: " + name + " Group: " + group + " - " + utl);
                 }

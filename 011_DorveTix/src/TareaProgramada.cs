@@ -11,7 +11,8 @@ namespace DorveTix
     /// Quartz builds a fresh instance per firing, so state that must survive between firings lives
     /// on the instance held by the organizer, reached through AlterEgo.
     /// </summary>
-    public class TareaProgramada : IStatefulJob
+    [DisallowConcurrentExecution, PersistJobDataAfterExecution]
+    public class TareaProgramada : IJob
     {
         public const string CODIGO = "codigo";
 
@@ -113,7 +114,7 @@ namespace DorveTix
         /// Quartz entry point; the real work runs on a new thread, so the Quartz worker returns at
         /// once instead of waiting for the process to exit.
         /// </summary>
-        public virtual void Execute(JobExecutionContext context)
+        public virtual void Execute(IJobExecutionContext context)
         {
             JobDataMap data = context.JobDetail.JobDataMap;
             Codigo = data.GetInt(CODIGO);
@@ -141,8 +142,8 @@ namespace DorveTix
 
                 // 1. Nuestra tarea
                 //  - Implementación + identificativo (parámetro)
-                JobDetail job = new JobDetail("job" + Codigo, group,
-                typeof(TareaProgramada));
+                IJobDetail job = JobBuilder.Create<TareaProgramada>().WithIdentity("job" + Codigo, group)
+                .StoreDurably().Build();
 
                 // Config params of the job
                 job.JobDataMap.Put(CODIGO, Codigo);
@@ -157,10 +158,10 @@ namespace DorveTix
                 // 3. El activador
                 //  - "Cuando" se quiere que inicie la tarea
                 string[] patrones = PatronPlanificacion.Split('|');
-                CronTrigger trigger;
+                ITrigger trigger;
                 for(int i = 0; i < patrones.Length; i++)
                 {
-                    trigger = new CronTrigger("trigger" + i, "job" + Codigo, "job" + Codigo, group, ToQuartzCronExpression(patrones[i]));
+                    trigger = TriggerBuilder.Create().WithIdentity("trigger" + i, "job" + Codigo).ForJob("job" + Codigo, group).WithCronSchedule(ToQuartzCronExpression(patrones[i])).Build();
                     sched.ScheduleJob(trigger);
                 }
             }
@@ -171,7 +172,7 @@ namespace DorveTix
             IScheduler sched = DorveTix.GetOrganizadorTareas().GetScheduler();
 
             // Para el trigger y elimina el Job
-            sched.DeleteJob("job" + Codigo, null);
+            sched.DeleteJob(new JobKey("job" + Codigo, "AlrivanCRON"));
         }
 
         /*

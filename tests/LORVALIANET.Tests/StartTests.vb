@@ -3,12 +3,29 @@ Imports System.IO
 Imports Xunit
 
 ' modMain.Main as the device runs it: the program started with Mono on a newly laid-out folder,
-' its windows looked for with xdotool on the display the tests run on.
+' its windows looked for with xdotool on a display of the class's own.
 Public Class StartTests
     Implements IDisposable
 
     Private ReadOnly root As String = NewDevice()
     Private ReadOnly started As New List(Of Process)
+    Private Shared ReadOnly display As String = OwnDisplay()
+
+    ''' <summary>An X display of the class's own (the in-process tests' windows would answer the
+    ''' program's search for a running copy), ended with the test run.</summary>
+    Private Shared Function OwnDisplay() As String
+        Dim n As Integer = 70
+        While File.Exists("/tmp/.X" & n & "-lock")
+            n += 1
+        End While
+        Dim xvfb As Process = Process.Start(New ProcessStartInfo("Xvfb", ":" & n & " -screen 0 1024x768x24") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() If Not xvfb.HasExited Then xvfb.Kill()
+        For i As Integer = 1 To 100
+            If File.Exists("/tmp/.X11-unix/X" & n) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return ":" & n
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each p As Process In started
@@ -22,6 +39,7 @@ Public Class StartTests
         Dim info As New ProcessStartInfo("mono", Path.Combine(root, "Alrivan", "LorvaLia.NET", "LORVALIANET.exe")) With {.UseShellExecute = False, .WorkingDirectory = Path.GetTempPath()}
         info.EnvironmentVariables("VELRARA_BATTERY") = battery.ToString()
         info.EnvironmentVariables("TMPDIR") = root
+        info.EnvironmentVariables("DISPLAY") = display
         Dim p As Process = Process.Start(info)
         started.Add(p)
         Return p
@@ -31,7 +49,9 @@ Public Class StartTests
     ''' (empty if none appears within a minute).</summary>
     Private Shared Function WaitForWindow(p As Process, name As String) As String()
         For i As Integer = 1 To 120
-            Using search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --pid " & p.Id & " --name . getwindowname %@") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim info As New ProcessStartInfo("xdotool", "search --pid " & p.Id & " --name . getwindowname %@") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+            info.EnvironmentVariables("DISPLAY") = display
+            Using search As Process = Process.Start(info)
                 Dim names As String() = search.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
                 search.WaitForExit()
                 If names.Contains(name) Then Return names
