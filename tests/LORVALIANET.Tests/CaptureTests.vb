@@ -8,27 +8,7 @@ Imports Xunit
 ' scanner stand-in, on a new device whose master database 007 made; each reads the Cap_ rows
 ' it writes.
 Public Class CaptureTests
-    Implements IDisposable
-
-    Private ReadOnly root As String
-    Private ReadOnly capture As String
-    Private ReadOnly master As String
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("VELRARA_SERIAL", "PDA-0042")
-        root = OpenDevice()
-        capture = Path.Combine(root, "Alrivan", "LorvaLia.db3")
-        master = Path.Combine(root, "Alrivan", "AlrivanMST.db3")
-        Dialogs.Reset()
-        Dialogs.Answer()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
-            f.Close()
-        Next
-        Directory.Delete(Path.GetDirectoryName(root), True)
-    End Sub
+    Inherits InProcessTests
 
     <Fact>
     Public Sub Entradas_ANoteOfASupplierThenItsLinesOnTheLineScreen()
@@ -149,7 +129,7 @@ Public Class CaptureTests
         Exec(capture, "INSERT INTO Cap_Traspasos (Terminal, Cod_Almacen, Cod_Articulo, Unidades) VALUES ('PDA-0042', 2, '1001', 7), ('OTRA', 1, '1002', 3)")
         Dim listed As String = Nothing
         Dialogs.Answer(Sub(r)
-                           listed = String.Join("|", DirectCast(DirectCast(r, frmRevisar).DataGrid1.DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(row) String.Join(" ", row.ItemArray)))
+                           listed = Grid(DirectCast(r, frmRevisar).DataGrid1.DataSource)
                            r.Close()
                        End Sub, Dialogs.Result(DialogResult.Yes), Dialogs.Result(DialogResult.Yes))
         Keys(Shown(New frmMenu_Opciones With {.ModoOperacion = clsLorvaLia.TipoOpcion.Traspaso}), "2")

@@ -6,31 +6,7 @@ Imports Xunit
 
 ' The capture screens of the main menu, part 2 (invoicing to settings), driven as in CaptureTests.
 Public Class CaptureTests2
-    Implements IDisposable
-
-    Private ReadOnly root As String
-    Private ReadOnly capture As String
-    Private ReadOnly master As String
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("VELRARA_SERIAL", "PDA-0042")
-        root = OpenDevice()
-        capture = Path.Combine(root, "Alrivan", "LorvaLia.db3")
-        master = Path.Combine(root, "Alrivan", "AlrivanMST.db3")
-        Dialogs.Reset()
-        Dialogs.Answer()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
-        Next
-        Directory.Delete(Path.GetDirectoryName(root), True)
-    End Sub
-
-    Private Shared Function Grid(source As Object) As String
-        Return String.Join("|", DirectCast(source, DataTable).Rows.Cast(Of DataRow)().Select(Function(row) String.Join(" ", row.ItemArray)))
-    End Function
+    Inherits InProcessTests
 
     ' The customer, then an order barcode (EAN-13 whose number is digits 2 to 12 without leading
     ' zeros, the check digit dropped), then lines of boxes (of UxC units) and units.

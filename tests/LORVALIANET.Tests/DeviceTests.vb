@@ -11,36 +11,24 @@ Imports Xunit
 ' CaptureTests; the device stand-in logs to VELRARA_LOG, the FTP server is Debian's pyftpdlib
 ' and the printer stubs/Printer (tests/run.sh preloads its library).
 Public Class DeviceTests
-    Implements IDisposable
+    Inherits InProcessTests
 
-    Private ReadOnly root As String
     Private ReadOnly program As String
-    Private ReadOnly capture As String
-    Private ReadOnly master As String
     Private ReadOnly log As String
     Private ReadOnly servers As New List(Of Process)
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("VELRARA_SERIAL", "PDA-0042")
-        root = OpenDevice()
         program = Path.Combine(root, "Alrivan", "LorvaLia.NET")
-        capture = Path.Combine(root, "Alrivan", "LorvaLia.db3")
-        master = Path.Combine(root, "Alrivan", "AlrivanMST.db3")
         log = Path.Combine(root, "device.log")
         Environment.SetEnvironmentVariable("VELRARA_LOG", log)
-        Dialogs.Reset()
-        Dialogs.Answer()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
-        Next
+    Public Overrides Sub Dispose()
         For Each p As Process In servers
             p.Kill()
             p.WaitForExit()
         Next
-        Directory.Delete(Path.GetDirectoryName(root), True)
+        MyBase.Dispose()
     End Sub
 
     Private Function Start(file As String, args As String) As Process

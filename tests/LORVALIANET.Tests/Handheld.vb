@@ -114,3 +114,37 @@ Public Module Screens
         Next
     End Sub
 End Module
+
+''' <summary>
+''' A test of the screens in-process: a new device opened as Main opens it, its serial
+''' PDA-0042, modal windows answered; the screens still open are closed and the device removed
+''' after each test.
+''' </summary>
+Public MustInherit Class InProcessTests
+    Implements IDisposable
+
+    Protected ReadOnly root As String
+    Protected ReadOnly capture As String
+    Protected ReadOnly master As String
+
+    Protected Sub New()
+        Environment.SetEnvironmentVariable("VELRARA_SERIAL", "PDA-0042")
+        root = OpenDevice()
+        capture = Path.Combine(root, "Alrivan", "LorvaLia.db3")
+        master = Path.Combine(root, "Alrivan", "AlrivanMST.db3")
+        Dialogs.Reset()
+        Dialogs.Answer()
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+            f.Close()
+        Next
+        Directory.Delete(Path.GetDirectoryName(root), True)
+    End Sub
+
+    ''' <summary>The rows of a grid's table as "a b|c d".</summary>
+    Protected Shared Function Grid(source As Object) As String
+        Return String.Join("|", DirectCast(source, DataTable).Rows.Cast(Of DataRow)().Select(Function(row) String.Join(" ", row.ItemArray)))
+    End Function
+End Class
