@@ -114,11 +114,12 @@ public class DorveTixTests : IDisposable
         string ran = Path.Combine(folder, "ran");
         Tarea(3, "touch " + ran, false, "", "", "", true);
         Organizador.Update();
-        WaitFor(() => File.Exists(ran) && StandIn.Rows(database, "SELECT En_Ejecucion FROM Tareas") == "False|");
+        // En_Ejecucion is 0 before the run as well: the run has ended once its start is recorded too.
+        const string recorded = "SELECT Ejecucion_Inmediata, CASE WHEN Ultimo_Intento IS NULL THEN 0 ELSE 1 END, CASE WHEN Ultima_Ejecucion IS NULL THEN 0 ELSE 1 END, En_Ejecucion FROM Tareas";
+        WaitFor(() => File.Exists(ran) && StandIn.Rows(database, recorded) == "False 1 1 False|");
 
         Assert.True(File.Exists(ran));
-        Assert.Equal("False 1 1 False|", StandIn.Rows(database,
-            "SELECT Ejecucion_Inmediata, CASE WHEN Ultimo_Intento IS NULL THEN 0 ELSE 1 END, CASE WHEN Ultima_Ejecucion IS NULL THEN 0 ELSE 1 END, En_Ejecucion FROM Tareas"));
+        Assert.Equal("False 1 1 False|", StandIn.Rows(database, recorded));
     }
 
     // While task 10 runs, one that CancelarPor it is skipped and one that EsperarPor it waits.
