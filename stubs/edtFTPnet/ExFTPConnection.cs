@@ -1,5 +1,8 @@
 // Stand-in for the commercial FTP component edtFTPnet/PRO, which is not served: only the members
-// that 015's export calls, handed on to FluentFTP. The licence properties are taken as given.
+// that 015's export calls, handed on to FluentFTP. The component's licence stays in force: the
+// stand-in knows no valid key, so Connect() refuses with FTPException before any connection is
+// made, whatever LicenseOwner and LicenseKey hold. Only a test's own call may set
+// ConnectWithoutLicenceForTests, so that the upload path behind the check stays tested.
 // Every command and its answer are logged to FTPConnection.LogFile at LogLevel.All.
 using System;
 using System.IO;
@@ -34,9 +37,17 @@ namespace EnterpriseDT.Net.Ftp
         }
     }
 
+    public class FTPException : Exception
+    {
+        public FTPException(string message) : base(message) { }
+    }
+
     public class ExFTPConnection : IDisposable
     {
         private FtpClient client;
+
+        /// <summary>Set by a test's own call only; no run of the program sets it.</summary>
+        public static bool ConnectWithoutLicenceForTests { get; set; }
 
         public string LicenseOwner { get; set; }
         public string LicenseKey { get; set; }
@@ -49,6 +60,8 @@ namespace EnterpriseDT.Net.Ftp
 
         public void Connect()
         {
+            if (!ConnectWithoutLicenceForTests)
+                throw new FTPException("The licence is not valid (owner '" + LicenseOwner + "'): the connection is refused");
             client = new FtpClient(ServerAddress, ServerPort, UserName, Password);
             client.OnLogEvent = (level, text) => FTPConnection.Log(text);
             FTPConnection.Log("Connecting to " + ServerAddress + ":" + ServerPort + " as " + UserName);

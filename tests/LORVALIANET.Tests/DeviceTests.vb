@@ -95,8 +95,13 @@ Public Class DeviceTests
                     End Try
                 End Function)
         File.WriteAllLines(Path.Combine(program, "wifi.txt"), {"127.0.0.1", port.ToString()})
-
-        Descargar(clsLorvaLia.TipoOpcion.Traspaso)
+        ' Behind the component's licence check, which refuses the code's placeholder key.
+        EnterpriseDT.Net.Ftp.ExFTPConnection.ConnectWithoutLicenceForTests = True
+        Try
+            Descargar(clsLorvaLia.TipoOpcion.Traspaso)
+        Finally
+            EnterpriseDT.Net.Ftp.ExFTPConnection.ConnectWithoutLicenceForTests = False
+        End Try
 
         Assert.Single(Directory.GetFiles(served, "Cap_Traspasos_PDA-0042_*.txt"))
         Assert.Single(Directory.GetFiles(served, "Files_Cap_Traspasos_PDA-0042_*.txt"))
