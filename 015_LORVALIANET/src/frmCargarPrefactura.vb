@@ -368,6 +368,7 @@ Public Class frmCargarPrefactura
                     MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
 
                 Me.Close()
+                Return
             End If
 
             Me.cmdAnterior.Enabled = index > 0
@@ -634,7 +635,7 @@ Public Class frmCargarPrefactura
     Private Sub Imprimir_Ubicacion()
         Dim oPrint As clsImpresoraZebra
         Dim intIndice As Integer
-        Dim arrUbic(4) As String
+        Dim arrUbic() As String = {"", "", "", "", ""}
         Dim arrSplit() As String
 
         ' The label takes the location shown for the current line, split at dots into the five

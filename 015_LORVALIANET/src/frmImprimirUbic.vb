@@ -132,11 +132,13 @@ Public Class frmImprimirUbic
             End While
 
 
-            ' Selecting the first entry loads it into the location fields, so it can be printed
-            ' right away.
+            ' Selecting the first entry loads it into the location fields, checked as a read
+            ' location is, so it can be printed right away.
             If lstUbicaciones.Items.Count > 0 Then
                 lstUbicaciones.SelectedIndex = 0
                 setUbicacion(lstUbicaciones.Text)
+                CompUbicacion(lstUbicaciones.Text)
+                blnExist = True
             End If
 
             If blnExist Then

@@ -64,9 +64,10 @@ Public Class frmRevisar
                 AgregarColumna("Artículo", "Cod_Articulo", 100)
                 AgregarColumna("Unidades", "Unidades", 50)
                 '
-                SelectGrid = "SELECT Cod_Proveedor, Documento, Cod_Articulo, Unidades" & _
+                ' The entry screens write the delivery note to DocumentoSTR.
+                SelectGrid = "SELECT Cod_Proveedor, DocumentoSTR AS Documento, Cod_Articulo, Unidades" & _
                              " FROM Cap_Entradas" & _
-                             " ORDER BY Cod_Proveedor, Documento"
+                             " ORDER BY Cod_Proveedor, DocumentoSTR"
                 '
             Case clsLorvaLia.TipoOpcion.Inventario
                 '

@@ -65,7 +65,8 @@ Public Class frmTraspasos
                 lblUxC.Text = Format(clsArt.UxCaja, "")
                 If clsArt.UxCaja = 0 Then txtBultos.Enabled = False
 
-                sqlCmd = New SQLiteCommand("SELECT Bultos, Unidades FROM Cap_Traspasos WHERE Cod_Almacen =" & Val(txtAlmacen.Text) & " AND Cod_Articulo = @Cod_Articulo", conAlrivan)
+                sqlCmd = New SQLiteCommand("SELECT Bultos, Unidades FROM Cap_Traspasos WHERE Cod_Almacen = @Cod_Almacen AND Cod_Articulo = @Cod_Articulo", conAlrivan)
+                sqlCmd.Parameters.AddWithValue("@Cod_Almacen", CInt(Val(txtAlmacen.Text)))
                 sqlCmd.Parameters.AddWithValue("@Cod_Articulo", txtArtCodigo.Text.Trim)
                 dr = sqlCmd.ExecuteReader
                 If dr.Read() Then
@@ -281,11 +282,15 @@ Public Class frmTraspasos
                 If txtArtCodigo.Text <> Nothing Then
                     Try
                         ' Adds to the row of the same destination and article, or inserts one.
-                        sqlCmd = New SQLiteCommand("UPDATE Cap_Traspasos SET Bultos = Bultos + " & txtBultos.Text & " ,Unidades = Unidades + " & Replace(decTotalUnidades, ",", ".") & " WHERE Cod_Almacen =" & Val(txtAlmacen.Text) & " AND Cod_Articulo = @Cod_Articulo", conAlrivan)
+                        sqlCmd = New SQLiteCommand("UPDATE Cap_Traspasos SET Bultos = Bultos + @Bultos, Unidades = Unidades + @Unidades WHERE Cod_Almacen = @Cod_Almacen AND Cod_Articulo = @Cod_Articulo", conAlrivan)
+                        sqlCmd.Parameters.AddWithValue("@Bultos", CDec(txtBultos.Text))
+                        sqlCmd.Parameters.AddWithValue("@Unidades", decTotalUnidades)
+                        sqlCmd.Parameters.AddWithValue("@Cod_Almacen", CInt(Val(txtAlmacen.Text)))
                         sqlCmd.Parameters.AddWithValue("@Cod_Articulo", txtArtCodigo.Text.Trim)
                         If sqlCmd.ExecuteNonQuery = 0 Then
-                            sqlCmd.CommandText = "INSERT INTO Cap_Traspasos (Terminal, Cod_Almacen, Cod_Articulo, Bultos, Unidades, Cod_Pedido) VALUES (@Terminal, " & Val(txtAlmacen.Text) & ", @Cod_Articulo, " & txtBultos.Text & ", " & Replace(decTotalUnidades, ",", ".") & ", " & intPedido & ")"
+                            sqlCmd.CommandText = "INSERT INTO Cap_Traspasos (Terminal, Cod_Almacen, Cod_Articulo, Bultos, Unidades, Cod_Pedido) VALUES (@Terminal, @Cod_Almacen, @Cod_Articulo, @Bultos, @Unidades, @Cod_Pedido)"
                             sqlCmd.Parameters.AddWithValue("@Terminal", If(strNSerial, String.Empty))
+                            sqlCmd.Parameters.AddWithValue("@Cod_Pedido", intPedido)
                             sqlCmd.ExecuteNonQuery()
                         End If
                     Catch ex As SQLite.SQLiteException
@@ -413,7 +418,8 @@ Public Class frmTraspasos
         Dim dr As SQLiteDataReader = Nothing
 
         Try
-            sqlCmd = New SQLiteCommand("SELECT Nombre FROM Almacenes WHERE Codigo = " & Cod_Almacen, conAlrivanM)
+            sqlCmd = New SQLiteCommand("SELECT Nombre FROM Almacenes WHERE Codigo = @Codigo", conAlrivanM)
+            sqlCmd.Parameters.AddWithValue("@Codigo", Cod_Almacen)
             dr = sqlCmd.ExecuteReader()
             If dr.Read() Then
                 lblAlmacen.Text = dr.Item("Nombre").ToString

@@ -204,6 +204,9 @@ Module modMain
         End Try
         ReleaseMutex(mutexHandle)
         Application.Exit()
+        ' Under Mono, Application.Exit called from a screen shown with ShowDialog does not make
+        ' Application.Run in Main return, so the process ends here, as it does on the device.
+        Environment.Exit(0)
     End Sub
 
     Public Sub SonidoLecturaOK()

@@ -19,6 +19,15 @@ Public Class CaptureTests
 
         Assert.Equal({"LorvaLia.NET - ENTRADAS", "¿Fin de la Entrada?"}, Dialogs.Seen)
         Assert.Equal("PDA-0042 401 9001 1001 0 6 . 31/12/2027 0 False", Rows(capture, "SELECT Terminal, Cod_Proveedor, DocumentoSTR, Cod_Articulo, Bultos, Unidades, Lote, Caducidad, SinCargo, EsRef FROM Cap_Entradas"))
+
+        ' REVISAR lists the entry under its delivery note.
+        Dim listed As String = Nothing
+        Dialogs.Answer(Sub(r)
+                           listed = Grid(DirectCast(r, frmRevisar).DataGrid1.DataSource)
+                           r.Close()
+                       End Sub)
+        Keys(Shown(New frmMenu_Opciones With {.ModoOperacion = clsLorvaLia.TipoOpcion.Entrada}), "2")
+        Assert.Equal("401 9001 1001 6", listed)
     End Sub
 
     <Fact>

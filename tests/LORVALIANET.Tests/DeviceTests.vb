@@ -16,6 +16,7 @@ Public Class DeviceTests
     Private ReadOnly program As String
     Private ReadOnly log As String
     Private ReadOnly servers As New List(Of Process)
+    Private ReadOnly folder As String = Directory.GetCurrentDirectory()
 
     Public Sub New()
         program = Path.Combine(root, "Alrivan", "LorvaLia.NET")
@@ -28,6 +29,7 @@ Public Class DeviceTests
             p.Kill()
             p.WaitForExit()
         Next
+        Directory.SetCurrentDirectory(folder)
         MyBase.Dispose()
     End Sub
 
@@ -47,6 +49,18 @@ Public Class DeviceTests
             Pump()
         Next
     End Sub
+
+    ''' <summary>The printer stand-in on COM2 in the device's folder, where the screens then run;
+    ''' returns the file that the printed labels land in.</summary>
+    Private Function StartPrinter() As String
+        Dim printed As String = Path.Combine(root, "printed.txt")
+        Using sh As Process = Process.Start(New ProcessStartInfo("/bin/sh", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/Printer/printer.sh") & " " & root & " " & printed) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            servers.Add(Process.GetProcessById(CInt(sh.StandardOutput.ReadLine())))
+            sh.WaitForExit()
+        End Using
+        Directory.SetCurrentDirectory(root)
+        Return printed
+    End Function
 
     Private Function Descargar(mode As clsLorvaLia.TipoOpcion) As frmMenu_Opciones
         Exec(capture, "INSERT INTO Cap_Traspasos (Terminal, Cod_Almacen, Cod_Articulo, Unidades) VALUES ('PDA-0042', 2, '1001', 7), ('OTRA', 1, '1002', 3)")
@@ -114,21 +128,11 @@ Public Class DeviceTests
     <Fact>
     Public Sub ImprimirUbic_PrintsTheLabelOfEachScannedLocation()
         Exec(master, "UPDATE Empresas SET Almacen_Inventario = 1; INSERT INTO Almacenes_Ubicaciones_Valores VALUES (1, '01', '03', '2', '', '', 0)")
-        Dim printed As String = Path.Combine(root, "printed.txt")
-        Using sh As Process = Process.Start(New ProcessStartInfo("/bin/sh", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/Printer/printer.sh") & " " & root & " " & printed) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            servers.Add(Process.GetProcessById(CInt(sh.StandardOutput.ReadLine())))
-            sh.WaitForExit()
-        End Using
-        Dim folder As String = Directory.GetCurrentDirectory()
-        Directory.SetCurrentDirectory(root)
-        Try
-            Shown(New frmImprimirUbic)
-            DecodeEvent.Scan("01.02.1..")
-            DecodeEvent.Scan("01.03.2..")
-            WaitFor(Function() File.Exists(printed) AndAlso File.ReadAllText(printed).Split({"PRINT"}, StringSplitOptions.None).Length = 3)
-        Finally
-            Directory.SetCurrentDirectory(folder)
-        End Try
+        Dim printed As String = StartPrinter()
+        Shown(New frmImprimirUbic)
+        DecodeEvent.Scan("01.02.1..")
+        DecodeEvent.Scan("01.03.2..")
+        WaitFor(Function() File.Exists(printed) AndAlso File.ReadAllText(printed).Split({"PRINT"}, StringSplitOptions.None).Length = 3)
 
         Dim labels As String() = File.ReadAllText(printed).Split({"PRINT" & vbLf}, StringSplitOptions.RemoveEmptyEntries)
         Assert.Equal(2, labels.Length)
@@ -140,14 +144,19 @@ Public Class DeviceTests
 
     ' A pro-forma read by its code is prepared line by line in location order: the location and
     ' the article's barcode must match the line's, then the units served are kept and the line
-    ' is marked prepared in the master data.
+    ' is marked prepared in the master data; F7 prints the label of the line's location, and
+    ' the last line saved closes the screen.
     <Fact>
     Public Sub Prefactura_PreparedLineByLine_RefusingAWrongLocationOrBarcode()
         Exec(master, "INSERT INTO Prefacturas_Clientes VALUES (901, 1, 1001, 0, 0, 5, '01', '02', '1', '', '', 7, 0), (901, 2, 1002, 0, 0, 3, '01', '03', '2', '', '', 7, 0)")
+        Dim printed As String = StartPrinter()
         Dim errors As New List(Of String)
+        ' An exception that a screen's handler leaves unhandled counts as an error too.
+        Dim thrown As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception.Message)
+        AddHandler Application.ThreadException, thrown
         Dialogs.Answer(Sub(lines)
                            Dim c As frmCargarPrefactura = DirectCast(lines, frmCargarPrefactura)
-                           Keys(c)
+                           Keys(c, "{F7}")
                            DecodeEvent.Scan("01.03.2")
                            errors.Add(c.lblError.Text)
                            DecodeEvent.Scan("01.02.1")
@@ -158,11 +167,17 @@ Public Class DeviceTests
                            DecodeEvent.Scan("01.03.2")
                            DecodeEvent.Scan("8410000000028")
                            Keys(c, "2", "{Return}")
+                           ' Saving the last line closes the screen; one left open fails the test.
+                           If c.Visible Then c.Close()
                        End Sub, Dialogs.Result(DialogResult.Yes))
         Dim f As frmLeerPrefactura = Shown(New frmLeerPrefactura)
         Keys(f, "901", "{Return}", "{F1}")
+        RemoveHandler Application.ThreadException, thrown
+        WaitFor(Function() File.Exists(printed) AndAlso File.ReadAllText(printed).Contains("PRINT"))
 
+        Assert.Contains("B 128 2 30 151 187 126 01.02.1.." & vbLf, File.ReadAllText(printed))
         Assert.Equal({"UBICACIÓN NO VÁLIDA", "CÓDIGO DE BARRA INCORRECTO"}, errors)
+        Assert.Equal({"frmCargarPrefactura", "La cantidad unidades es inferior a la cantidad pedida." & vbCrLf & "¿DESEA GUARDAR?", "No quedan líneas por procesar."}, Dialogs.Seen)
         Assert.Equal("PDA-0042 901 1 1001 5 01 02 1|PDA-0042 901 2 1002 2 01 03 2", Rows(capture, "SELECT Terminal, Codigo, Num_Linea, Cod_Articulo, Pedido, Ubic1, Ubic2, Ubic3 FROM Cap_Prefacturas_Clientes ORDER BY Orden"))
         Assert.Equal("1 True|2 True", Rows(master, "SELECT Num_Linea, Preparado FROM Prefacturas_Clientes WHERE Codigo = 901"))
     End Sub

@@ -8,6 +8,7 @@ Public Class StartTests
     Implements IDisposable
 
     Private ReadOnly root As String = NewDevice()
+    Private ReadOnly roots As New List(Of String) From {root}
     Private ReadOnly started As New List(Of Process)
     Private Shared ReadOnly display As String = OwnDisplay()
 
@@ -32,11 +33,15 @@ Public Class StartTests
             If Not p.HasExited Then p.Kill()
             p.WaitForExit()
         Next
-        Directory.Delete(Path.GetDirectoryName(root), True)
+        For Each r As String In roots
+            Directory.Delete(Path.GetDirectoryName(r), True)
+        Next
     End Sub
 
-    Private Function Start(Optional battery As Integer = 80) As Process
-        Dim info As New ProcessStartInfo("mono", Path.Combine(root, "Alrivan", "LorvaLia.NET", "LORVALIANET.exe")) With {.UseShellExecute = False, .WorkingDirectory = Path.GetTempPath()}
+    ''' <summary>The program of <paramref name="device"/> (the test's own by default) started, with
+    ''' the temporary folder of its single-instance lock the same for every device.</summary>
+    Private Function Start(Optional battery As Integer = 80, Optional device As String = Nothing) As Process
+        Dim info As New ProcessStartInfo("mono", Path.Combine(If(device, root), "Alrivan", "LorvaLia.NET", "LORVALIANET.exe")) With {.UseShellExecute = False, .WorkingDirectory = Path.GetTempPath()}
         info.EnvironmentVariables("VELRARA_BATTERY") = battery.ToString()
         info.EnvironmentVariables("TMPDIR") = root
         info.EnvironmentVariables("DISPLAY") = display
@@ -62,12 +67,25 @@ Public Class StartTests
         Return {}
     End Function
 
+    ''' <summary>Keys pressed, one at a time, in the process's window named <paramref name="name"/>.</summary>
+    Private Shared Sub Press(p As Process, name As String, ParamArray keys As String())
+        For Each k As String In keys
+            Dim info As New ProcessStartInfo("xdotool", "search --sync --onlyvisible --pid " & p.Id & " --name ^" & name & "$ windowfocus --sync key " & k) With {.UseShellExecute = False}
+            info.EnvironmentVariables("DISPLAY") = display
+            Using x As Process = Process.Start(info)
+                x.WaitForExit()
+            End Using
+            Threading.Thread.Sleep(500)
+        Next
+    End Sub
+
     <Fact>
     Public Sub NewDevice_CreatesTheCaptureDatabaseWritesTheModelAndShowsTheMenuItsParametersAllow()
         ' Cap_OpcionesOcultar hides the options whose bits it sets: 1 is ENTRADAS.
         Exec(Path.Combine(root, "Alrivan", "AlrivanMST.db3"), "UPDATE Empresas_Parametros SET ValorDefecto = '1' WHERE Prm_Nombre = 'Cap_OpcionesOcultar'")
 
-        Dim names As String() = WaitForWindow(Start(), "frmMenu")
+        Dim program As Process = Start()
+        Dim names As String() = WaitForWindow(program, "frmMenu")
 
         Assert.Contains("1. INVENTARIO", names)
         Assert.DoesNotContain(names, Function(n) n.EndsWith("ENTRADAS"))
@@ -77,6 +95,14 @@ Public Class StartTests
         Dim model As String() = File.ReadAllLines(Path.Combine(root, "Alrivan", "model.txt"))
         Assert.Equal(3, model.Length)
         Assert.Equal(root, model(2))
+
+        ' SALIR DE LorvaLia.NET (2 in CONFIGURACION, the 7th button of the third page) ends the
+        ' program, so the next start, on a device laid out anew, opens the menu.
+        Press(program, "frmMenu", "7", "7", "7")
+        Press(program, "frmMenu_Otros", "2")
+        Assert.True(program.WaitForExit(30000))
+        roots.Add(NewDevice())
+        Assert.NotEmpty(WaitForWindow(Start(device:=roots(1)), "frmMenu"))
     End Sub
 
     <Fact>
