@@ -362,7 +362,7 @@ internal sealed class Main
 		SqlCommand sqlCommand = new SqlCommand();
 		try
 		{
-			sqlConnection.ConnectionString = "server = " + server + "; Database=" + cdb.DBName + "; user=" + user + "; pwd=" + password + ";Asynchronous Processing=true";
+			sqlConnection.ConnectionString = "server = " + server + "; Database=" + cdb.DBName + "; user=" + user + "; pwd=" + password;
 			sqlConnection.Open();
             
 			sqlCommand.Connection = sqlConnection;

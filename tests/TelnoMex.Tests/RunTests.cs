@@ -183,6 +183,9 @@ namespace TelnoMex.Tests
             Run(DateTime.Today.AddDays(7 - (int)DateTime.Today.DayOfWeek).ToString("yyyy-MM-dd") + " 03:00:00");
 
             Assert.Equal("check|index|", StandIn.Rows(db, "SELECT Step FROM Upkeep"));
+            // sp_updatestats: the stand-in's ANALYZE leaves its statistics table in the database.
+            Assert.Equal("sqlite_stat1|", StandIn.Rows(db, "SELECT name FROM sqlite_master WHERE name = 'sqlite_stat1'"));
+            Assert.False(File.Exists(Path.Combine(bin, "TelnoMex.log")));
             Assert.Equal("/SetFechaBackup.aspx?Key=AB12&Tipo=1", Notices().Last());
         }
 
