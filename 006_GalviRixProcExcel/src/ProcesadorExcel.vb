@@ -380,10 +380,9 @@ Public Class ProcesadorExcel
             cuenta = " (Cuenta ='" & cuenta.Replace("'", "''") & "')"
         End If
 
-        ' The @Dpto parameter is always taken from the field, not from this argument; a zero
-        ' argument also sets the field to zero for every later lookup in the run.
+        ' @Dpto is the cell's department where it gives one, else the Dpto property.
         If (dpto = 0) Then
-            _dpto = dpto
+            dpto = _dpto
         End If
 
         ' Type codes: 0 balance, 1 debit, 2 credit, 3 opening. The callers pass the previous year
@@ -410,7 +409,7 @@ Public Class ProcesadorExcel
             cmd.Parameters.AddWithValue("@Cuenta", cuenta)
             cmd.Parameters.AddWithValue("@MesI", mesI)
             cmd.Parameters.AddWithValue("@MesF", mesF)
-            cmd.Parameters.AddWithValue("@Dpto", _dpto)
+            cmd.Parameters.AddWithValue("@Dpto", dpto)
             dValue = CType(cmd.ExecuteScalar(), Decimal)
             cmd.Dispose()
 

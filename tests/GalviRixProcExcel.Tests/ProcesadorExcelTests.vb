@@ -54,13 +54,15 @@ Public Class ProcesadorExcelTests
                      "A5", "haber(""430"")", "A6", "haberm(""431"",1,1)", "A7", "debea(""430"")", "A8", "habera(""430"")",
                      "A9", "apertura(""430"")", "A10", "aperturaa(""430"")", "A11", "ejercicio()", "A12", "empresa()",
                      "A13", "desde()", "A14", "hasta()", "A15", "_saldo(""430"")-saldo(""431"")", "A16", "_si(saldo(""430"")>100,1,0)",
-                     "A17", "Texto libre", "A18", "otra(""430"")")
+                     "A17", "Texto libre", "A18", "otra(""430"")", "A19", "saldo(""430"",1,12,2)")
 
         Assert.Equal("450 400 500 300 50 75.5 500 100 1000 10", String.Join(" ", {"A1", "A2", "A3", "A4", "A5", "A6", "A7", "A8", "A9", "A10"}.Select(Function(a) r(a))))
         Assert.Equal("2026|Empresa: 1 - Acme|Desde: Enero|Hasta: Diciembre", String.Join("|", r("A11"), r("A12"), r("A13"), r("A14")))
         Assert.Equal("=(450--75.5)", r("A15"))
         Assert.Equal("=(IF(450>100,1,0))", r("A16"))
         Assert.Equal("Texto libre|otra(""430"")", r("A17") & "|" & r("A18"))
+        ' Department 2 only, beside A1's all departments.
+        Assert.Equal("300", r("A19"))
     End Sub
 
     <Fact>
@@ -72,8 +74,8 @@ Public Class ProcesadorExcelTests
     End Sub
 
     <Fact>
-    Public Sub Execute_ACellNamingADepartmentUsesTheProcessorsDepartment()
-        Dim r = Fill(Contab(), "1", Sub(e) e.Dpto = 2, "A1", "saldo(""430"",1,12,2)")
+    Public Sub Execute_ACellNamingNoDepartmentUsesTheProcessorsDepartment()
+        Dim r = Fill(Contab(), "1", Sub(e) e.Dpto = 2, "A1", "saldo(""430"")")
 
         Assert.Equal("300", r("A1"))
     End Sub
