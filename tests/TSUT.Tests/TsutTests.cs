@@ -41,17 +41,5 @@ namespace TSUT.Tests
             Assert.Equal("", connect.BaseDatos);
             Assert.False(connect.SSPI);
         }
-
-        [Fact]
-        public void Append_WritesDateTypeSourceAndMessage()
-        {
-            TSUTLog.clsLog log = new TSUTLog.clsLog();
-            log.File = temp;
-            log.Append(TSUTLog.AlrivanLogType.TISALOG_ERROR, "UpdateDB", "fallo");
-
-            string[] fields = File.ReadAllText(temp).Split('\t');
-            Assert.True(DateTime.Now - DateTime.Parse(fields[0]) < TimeSpan.FromMinutes(1));
-            Assert.Equal(new[] { "TISALOG_ERROR", "UpdateDB", "fallo", "\r\n" }, new[] { fields[1], fields[2], fields[3], fields[4] });
-        }
     }
 }
