@@ -6,14 +6,18 @@ Usage: face.py PORT FOLDER
 An HTTP server on 127.0.0.1:PORT answering the SOAP 1.1 operation enviarFactura (namespace
 https://webservice.face.gob.es, document/literal, at any path). The invoice file comes in
 base64; when it is a Facturae document carrying an XML signature with its signed XAdES
-properties, it is kept as FOLDER/<registration number>.xml and the answer is code 0 with the
-number, assigned in sequence (the last one is kept in FOLDER/numero.txt); a line
+properties, and that signature verifies (Debian's xmlsec1: every signed reference's digest, the
+document's and the signed properties', and the signature value against the certificate that
+the document carries; the certificate's own chain of trust is not checked), it is kept as
+FOLDER/<registration number>.xml and the answer is code 0 with the number, assigned in sequence (the last one is kept in FOLDER/numero.txt); a line
 "<number> <e-mail> <file name>" is added to FOLDER/registro.txt. Otherwise the answer is code
 300 and why. Any other operation, or a request that cannot be read, gets a SOAP fault.
 """
 import base64
 import os
+import subprocess
 import sys
+import tempfile
 import xml.etree.ElementTree as ET
 from http.server import BaseHTTPRequestHandler, HTTPServer
 
@@ -47,6 +51,14 @@ def why_refused(document):
         return "La factura no está firmada"
     if signature.find(".//{%s}SignedProperties" % XADES) is None:
         return "La firma no es XAdES"
+    with tempfile.NamedTemporaryFile(suffix=".xml") as f:
+        f.write(document)
+        f.flush()
+        check = subprocess.run(["xmlsec1", "--verify", "--insecure", "--id-attr:Id", XADES + ":SignedProperties", f.name],
+                               capture_output=True, text=True)
+    if check.returncode != 0:
+        errors = [line.rsplit(":", 1)[-1].strip() for line in check.stderr.splitlines() if line.startswith("func=")]
+        return "La firma no es válida" + (": " + errors[0] if errors else "")
     return None
 
 
