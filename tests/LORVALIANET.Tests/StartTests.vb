@@ -73,7 +73,7 @@ Public Class StartTests
             Dim info As New ProcessStartInfo("xdotool", "search --sync --onlyvisible --pid " & p.Id & " --name ^" & name & "$ windowfocus --sync key " & k) With {.UseShellExecute = False}
             info.EnvironmentVariables("DISPLAY") = display
             Using x As Process = Process.Start(info)
-                x.WaitForExit()
+                If Not x.WaitForExit(30000) Then x.Kill()
             End Using
             Threading.Thread.Sleep(500)
         Next
