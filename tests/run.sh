@@ -20,7 +20,12 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 out=$(mktemp -d)
 for dll in tests/*/bin/Debug/*.Tests.dll; do
   name=$(basename "$dll" .dll)
-  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$out/$name.xml" || true
+  # A runner that leaves no result file (Mono now and then hangs at its exit) gets one more run.
+  for try in 1 2; do
+    timeout 600 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$out/$name.xml" || true
+    [ -f "$out/$name.xml" ] && break
+    [ $try = 1 ] && echo "tests/run.sh: $name left no result file; running it once more"
+  done
 done
 python3 - "$out" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET
