@@ -1325,9 +1325,9 @@ namespace ZalriLio.SQLCompare.Engine
         public void AddAction(SelectTableEvent e)
         {
             bool dirty = Dirty;
-            // The result of DataCompareUserActions.AddAction replaces Dirty directly, and the
-            // event is raised only on a change from clean to dirty.
-            Dirty = DataCompareUserActions.AddAction(m_SelectTableActions, DCOptions, e);
+            // The result of DataCompareUserActions.AddAction can set Dirty but never clears it, and
+            // the event is raised only on a change from clean to dirty.
+            Dirty = DataCompareUserActions.AddAction(m_SelectTableActions, DCOptions, e) || dirty;
             if (!dirty && Dirty && ProjectDirtyStateChanged!=null)
                 ProjectDirtyStateChanged(this, EventArgs.Empty);
         }
@@ -1337,9 +1337,9 @@ namespace ZalriLio.SQLCompare.Engine
         /// </summary>
         public void ClearActions()
         {
-            // Dirty becomes true only if there was something to remove; clearing an empty list
-            // sets it to false.
-            Dirty = m_SelectTableActions.Count > 0;
+            // Dirty becomes true if there was something to remove; clearing an empty list leaves
+            // it as it was.
+            Dirty = m_SelectTableActions.Count > 0 || Dirty;
             m_SelectTableActions.Clear();
         }
 
@@ -1388,7 +1388,7 @@ namespace ZalriLio.SQLCompare.Engine
             // Copies only the list itself. The entries are shared with the source.
             returnVal.m_SelectTableActions = CreateCopyOfSelectTableActions(project.m_SelectTableActions);
 
-            returnVal.m_DCGroupingStyle = project.m_DCGroupingStyle;
+            returnVal.m_SCGroupingStyle = project.m_SCGroupingStyle;
 
             returnVal.m_SessionSettings = project.m_SessionSettings;
 

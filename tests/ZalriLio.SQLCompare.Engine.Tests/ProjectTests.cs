@@ -193,9 +193,18 @@ namespace ZalriLio.SQLCompare.Engine.Tests
             Assert.Equal(Project.ProjectChangesEffect.None, project.ChangesEffect);
             project.DataSource1 = new LiveDatabaseSource { ServerName = "otro", DatabaseName = "A" };
             Assert.Equal(Project.ProjectChangesEffect.Recompare, project.ChangesEffect);
+            project.SCGroupingStyle = GroupingStyle.Flat;
             Project clone = Project.DoClone(project);
             Assert.Equal(project, clone);
             Assert.True(clone.Dirty);
+
+            // A repeated table action and clearing an empty list change nothing: unsaved edits stay dirty.
+            project.AddAction(new SelectTableEvent(SelectTableEventAction.MapTables, "dbo.A"));
+            project.AddAction(new SelectTableEvent(SelectTableEventAction.MapTables, "dbo.A"));
+            Assert.True(project.Dirty);
+            project.ClearActions();
+            project.ClearActions();
+            Assert.True(project.Dirty);
         }
     }
 }
