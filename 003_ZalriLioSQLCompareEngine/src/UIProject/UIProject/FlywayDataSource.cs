@@ -60,7 +60,11 @@ namespace ZalriLio.SQLCompare.Engine.UIProject.UIProject
 
         public IDataSource Clone()
         {
-            return new FlywayDataSource(ProjectFilePath);
+            return new FlywayDataSource(ProjectFilePath)
+            {
+                ServerName = ServerName,
+                DatabaseName = DatabaseName
+            };
         }
         
         /// <summary>
