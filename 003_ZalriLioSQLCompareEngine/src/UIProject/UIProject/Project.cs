@@ -346,7 +346,7 @@ public class Project : IZalriLioSerializable
         // options carry the same flags.
         newObj.DCOptions = project.DCOptions.Clone();
         newObj.m_SelectTableActions = CreateCopyOfSelectTableActions(project.m_SelectTableActions);
-        newObj.DCGroupingStyle = project.DCGroupingStyle;
+        newObj.SCGroupingStyle = project.SCGroupingStyle;
         newObj.SessionSettings = project.SessionSettings;
         newObj.IsSsmsIntegrationPackGeneratedProject = project.IsSsmsIntegrationPackGeneratedProject;
 
