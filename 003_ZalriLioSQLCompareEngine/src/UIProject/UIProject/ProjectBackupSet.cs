@@ -56,9 +56,9 @@ internal class ProjectBackupSet : IBackupSet, IZalriLioSerializable
         {
             IsIncomplete = formatter.ReadBool("Incomplete");
         }
-        // Keeps the version read from the file instead of 5, so older sets report their own
-        // version.
-        Version = versionId;
+        // Reports the current version 5, because Serialize always writes every field that
+        // version expects.
+        Version = 5;
         return true;
     }
 
