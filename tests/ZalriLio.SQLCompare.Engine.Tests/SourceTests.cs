@@ -115,6 +115,11 @@ namespace ZalriLio.SQLCompare.Engine.Tests
             Assert.Equal(SqlOptions.OutputCommentHeader | SqlOptions.DisableTriggers, info.EngineDataCompareOptions.SqlOptions);
             Directory.CreateDirectory(Path.Combine(folder, "schema-model"));
             Assert.Equal("schema-model", new FlywayDataSource(path).ToFolderDataSource().DatabaseName);
+
+            // The file asked for is the one read, also where its name holds "user".
+            string named = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "b")).FullName, "superuser.toml");
+            File.Copy(path, named);
+            Assert.Equal(Path.Combine(folder, "b", "schema-model"), new TomlProjectLoader().Get(named).SchemaModelPath);
         }
 
         [Fact]

@@ -10,7 +10,8 @@ namespace ZalriLio.SQLCompare.Engine.UIProject.UIProject.Toml
     {
         public TomlInfo Get(string tomlFilePath)
         {
-            var table = Deserializer.DeserializeProjectToml(DiscoverFiles(tomlFilePath).projectFilePath);
+            DiscoverFiles(tomlFilePath);
+            var table = Deserializer.DeserializeProjectToml(tomlFilePath);
 
             return new TomlInfo(table.SchemaModelPath, OptionsMapping.SchemaCompareOptions(table), OptionsMapping.DataCompareOptions(table));
         }
@@ -30,7 +31,7 @@ namespace ZalriLio.SQLCompare.Engine.UIProject.UIProject.Toml
             }
 
             var tomlFiles = System.IO.Directory.GetFiles(
-                System.IO.Path.GetDirectoryName(tomlFilePath),
+                System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(tomlFilePath)),
                 "*.toml");
 
             string? projectContent = null;
