@@ -89,14 +89,27 @@ EXECUTE sp_executesql @stmt = @giveSaOwnership;";
 
 			// The database has to exist before its owner and change tracking can be altered, so
 			// these run in this order.
+			var created = false;
 			try
 			{
 				m_DatabaseExecutor.ExecuteInstanceNonQuery(sql);
+				created = true;
 				m_DatabaseExecutor.ExecuteInstanceNonQuery(SysAdminAsOwnerSql(name));
 				m_DatabaseExecutor.ExecuteInstanceNonQuery(ChangeTrackingOnSql2008AndLater(name));
 			}
 			catch (SqlException ex)
 			{
+				if (created)
+				{
+					try
+					{
+						DropDatabaseIfExists();
+					}
+					catch (SqlException)
+					{
+						// The original error below is the one reported.
+					}
+				}
 				// What is thrown depends on the strategy: either the raw SqlException or a wrapped
 				// TemporaryDatabaseException.
 				throw m_ExceptionReportingStrategy.ConstructExceptionFor(ex, GetConnectionProperties());
