@@ -41,15 +41,11 @@ internal sealed class Main
 			company = config.Company;
 			strEMail = config.EMail;
 			strClientKey = GetClientKey();
-			// This sends the type "0" notice once per run, before any database is processed. It
-			// goes out whether or not any backup later succeeds. Each successful backup sends
-			// another one.
-			BackupWebNotify();
+			// The type "0" notice is sent only by each successful backup.
 			bool isSunday = DateTime.Now.DayOfWeek == DayOfWeek.Sunday;
 			// An exception from one database's steps that is not caught inside the step ends the
-			// whole loop in the catch below. BackupHistoryCheck only guards the delete itself, so
-			// if GetFiles throws, for example on a missing Target folder, the remaining databases
-			// are skipped.
+			// whole loop in the catch below. BackupHistoryCheck guards the folder listing and each
+			// delete, so a missing Target folder is only logged.
 			foreach (object item in config.GetAllConfigDB())
 			{
 				ConfigDB cdb = (ConfigDB)item;
@@ -335,7 +331,19 @@ internal sealed class Main
 		// midnight seven days ago is deleted. With a negative Days the cutoff lies in the future,
 		// so every matching file qualifies.
 		DateTime objDate = DateTime.Today.AddDays(checked(0 - cdb.Days));
-		string[] files = System.IO.Directory.GetFiles(cdb.Target, cdb.BackupName + "*.bak");
+		string[] files;
+		try
+		{
+			files = System.IO.Directory.GetFiles(cdb.Target, cdb.BackupName + "*.bak");
+		}
+		catch (Exception exception)
+		{
+			ProjectData.SetProjectError(exception);
+			Exception ex = exception;
+			WriteException("BackupHistoryCheck", ex);
+			ProjectData.ClearProjectError();
+			return;
+		}
 		foreach (string file in files)
 		{
 			if (DateTime.Compare(System.IO.File.GetLastWriteTime(file), objDate) < 0)

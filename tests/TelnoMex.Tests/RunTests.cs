@@ -146,7 +146,7 @@ namespace TelnoMex.Tests
             Assert.True(File.Exists(Path.Combine(target, db + ".bak")));
             Assert.False(File.Exists(old));
             Assert.True(File.Exists(recent));
-            Assert.Equal(new[] { "/SetFechaBackup.aspx?Key=AB12&Tipo=0", "/SetFechaBackup.aspx?Key=AB12&Tipo=0" }, Notices());
+            Assert.Equal(new[] { "/SetFechaBackup.aspx?Key=AB12&Tipo=0" }, Notices());
             Assert.Empty(Mails());
             Assert.Equal("reciente|BACKUP|", StandIn.Rows(db, "SELECT Command FROM SQL_CommandLog ORDER BY EndTime"));
         }
@@ -168,7 +168,7 @@ namespace TelnoMex.Tests
             Assert.Matches("^Servidor: " + StandIn.Server + "\r\nBase de Datos: " + failing + "\r\n\r\n.+\r\n\r\nCopia de seguridad ha devuelto error: 3$", Body(mails[0]));
             Assert.EndsWith("Base de Datos: " + missing, Body(mails[1]).Split('\r')[1]);
             Assert.EndsWith("No existe procedimiento almacenado SQL_DatabaseBackup", Body(mails[1]));
-            Assert.Equal(new[] { "/SetFechaBackup.aspx?Key=AB12&Tipo=0" }, Notices());
+            Assert.False(File.Exists(Path.Combine(servers.Folder, "notify.txt")));
         }
 
         [Fact]
@@ -192,13 +192,21 @@ namespace TelnoMex.Tests
         [Fact]
         public void Run_WritesAnErrorToTheLogFileBesideTheProgram()
         {
-            Configure("NoExiste" + Guid.NewGuid().ToString("N").Substring(0, 6));
+            string next = StandIn.NewDatabase("Next", "CREATE TABLE SQL_CommandLog (Command nvarchar(200), EndTime datetime)", BackupProcedure);
+            Configure("NoExiste" + Guid.NewGuid().ToString("N").Substring(0, 6), next);
+            // The first database's Target folder is missing: its error is logged and the next one is still backed up.
+            string config = Path.Combine(bin, "Backup.Config.xml");
+            XDocument doc = XDocument.Load(config);
+            doc.Root.Element("DataBase").SetAttributeValue("Target", Path.Combine(root, "falta"));
+            doc.Save(config);
 
             Run();
 
             string log = File.ReadAllText(Path.Combine(bin, "TelnoMex.log"));
             Assert.Contains("DatabaseBackup", log);
             Assert.Contains("Cannot open database", log);
+            Assert.Contains("[BackupHistoryCheck]", log);
+            Assert.True(File.Exists(Path.Combine(target, next + ".bak")));
             // Each failing step mails its error: the backup and the log purge.
             Assert.Equal(2, Mails().Length);
         }
