@@ -208,8 +208,8 @@ namespace DorveTix
 				using (SqlConnection conn = new SqlConnection(DorveTix.GetConnectionString()))
 				{
 					conn.Open();
-					string sqlCode = "EXEC sp_configure 'show advanced options', 1 GO RECONFIGURE GO EXEC sp_configure 'xp_cmdshell', 1 GO RECONFIGURE GO";
-					using (SqlCommand command = new SqlCommand(sqlCode))
+					string sqlCode = "EXEC sp_configure 'show advanced options', 1; RECONFIGURE; EXEC sp_configure 'xp_cmdshell', 1; RECONFIGURE;";
+					using (SqlCommand command = new SqlCommand(sqlCode, conn))
 					{
 						command.ExecuteNonQuery();
 					}
