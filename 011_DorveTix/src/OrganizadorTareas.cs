@@ -6,6 +6,7 @@ using Quartz.Impl;
 using RemotableObjects;
 using System.Data.SqlClient;
 using System.Diagnostics;
+using System.Runtime.CompilerServices;
 
 namespace DorveTix
 {
@@ -49,6 +50,7 @@ namespace DorveTix
         /// Any failure while reading leaves the current set untouched, and a duplicate Codigo
         /// throws inside the try block, which aborts the whole refresh.
         /// </summary>
+        [MethodImpl(MethodImplOptions.Synchronized)]
         public void Update()
         {
             Dictionary<int, TareaProgramada> refresco = new Dictionary<int,TareaProgramada>();
@@ -114,8 +116,8 @@ namespace DorveTix
             // Añado nuevas tareas y actualizo las ya existentes.
             foreach (TareaProgramada tareaProgramada in refresco.Values)
             {
-                // The immediate run starts before the flag is cleared in the database, so a
-                // refresh that arrives in the meantime can start it a second time.
+                // The immediate run starts before the flag is cleared in the database; refreshes
+                // run one at a time, so only a failed clear lets a later refresh start it again.
                 if (tareaProgramada.EjecucionInmediata)
                 {
                     Thread tReal = new Thread(tareaProgramada.Execute); 
@@ -248,7 +250,7 @@ namespace DorveTix
         public void Notify(String text)
         {
             // Only this exact message triggers a reload. The reload runs on its own thread, so the
-            // remoting caller does not wait on it, and two close notifications can overlap.
+            // remoting caller does not wait on it, and close notifications reload one at a time.
             if (text.Equals("DorveTix"))
             {
                 Thread tReal = new Thread(Update);
