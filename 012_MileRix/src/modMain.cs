@@ -186,6 +186,11 @@ namespace MileRix
 
 								}
 
+								if (dr1.IsNull((int)i2))
+								{
+									valorParametro = DBNull.Value;
+								}
+
 								strSQl = "@p" + i2.ToString();
 								cmd.Parameters.AddWithValue(strSQl, valorParametro);
 

@@ -82,14 +82,16 @@ namespace MileRix.Tests
         public void Main_ReplacesEachTableWithTheRowsOfItsFile_ConvertingValues()
         {
             WriteTable("Paises", new object[] { 5, "España" }, new object[] { 9, "Francia" });
-            WriteTable("Articulos", new object[] { 1, "Tornillo", true, 12.5m, "Verdadero" }, new object[] { 2, "Tuerca", false, 0.75m, "falso" });
+            WriteTable("Articulos", new object[] { 1, "Tornillo", true, 12.5m, "Verdadero" }, new object[] { 2, "Tuerca", false, 0.75m, "falso" },
+                new object[] { 3, null, null, null, null });
 
             string output = RunMain();
 
             Assert.Contains("Paises : 5 - España", output);
             Assert.Contains("Articulos : 2 - Tuerca", output);
             Assert.Equal("5 España|9 Francia|", StandIn.Rows(database, "SELECT Codigo, Nombre FROM Paises ORDER BY Codigo"));
-            Assert.Equal("1 Tornillo True 12.5000 True|2 Tuerca False 0.7500 False|", StandIn.Rows(database,
+            // Empty cells of the file stay NULL.
+            Assert.Equal("1 Tornillo True 12.5000 True|2 Tuerca False 0.7500 False|3    |", StandIn.Rows(database,
                 "SELECT Codigo, Nombre, Activo, Precio, Texto FROM Articulos ORDER BY Codigo"));
             StandIn.Exec(database, "INSERT INTO Paises (Nombre) VALUES ('Italia')");
             Assert.Equal(10, StandIn.Scalar(database, "SELECT Codigo FROM Paises WHERE Nombre = 'Italia'"));
