@@ -69,8 +69,11 @@ public class ScaDataSource : IDataSource, IZalriLioSerializable
 
     public IDataSource Clone()
     {
-        // ServerName and DatabaseName are not copied, so a clone has the defaults for those two.
-        return new ScaDataSource(m_ScaProjectReader, ProjectFilePath);
+        return new ScaDataSource(m_ScaProjectReader, ProjectFilePath)
+        {
+            ServerName = ServerName,
+            DatabaseName = DatabaseName
+        };
     }
 
     public bool IsValid
