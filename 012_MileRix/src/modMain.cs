@@ -121,14 +121,14 @@ namespace MileRix
 						// Column names are joined in file order, e.g. "Id, Nombre, Activo", and
 						// the parameters @p0, @p1, @p2 are built in the same order so each value
 						// lines up with its column.
-						for (i = 0; i <= (short)(ds.Tables[0].Columns.Count - 1); i = (short)unchecked((short)(i + 1)))
+						for (i = 0; i <= (short)(ds.Tables[0].Columns.Count - 1); i = (short)(i + 1))
 						{
-							campos = Conversions.ToString(campos + Interaction.IIf(campos == string.Empty, string.Empty, ", ") + ds.Tables[0].Columns[(int)i].ColumnName);
+							campos = Conversions.ToString(campos + Interaction.IIf(campos == string.Empty, string.Empty, ", ") + ds.Tables[0].Columns[i].ColumnName);
 						}
 
 						for (int j = 0; j <= ds.Tables[0].Rows.Count - 1; j++)
 						{
-							dr1 = ds.Tables[0].Rows[(int)j];
+							dr1 = ds.Tables[0].Rows[j];
 
 							// The progress line reads columns 0 and 1, so every file needs at
 							// least two columns.
@@ -138,14 +138,14 @@ namespace MileRix
 							cmd.Parameters.Clear();
 							for (short i2 = 0; i2 <= (short)(ds.Tables[0].Columns.Count - 1); i2 = (short)(i2 + 1))
 							{
-								tipoDato = ds.Tables[0].Columns[(int)i2].DataType.Name;
+								tipoDato = ds.Tables[0].Columns[i2].DataType.Name;
 
 								switch (tipoDato)
 								{
 
 									case "String":
 										// verdadero, falso o true, false 
-										valor = ds.Tables[0].Rows[(int)j][(int)i2].ToString().ToLower();
+										valor = ds.Tables[0].Rows[j][i2].ToString().ToLower();
 
 										// String columns holding "true"/"verdadero" or
 										// "false"/"falso", in any case, are sent as "1" and "0".
@@ -159,7 +159,7 @@ namespace MileRix
 										}
 										else
 										{
-											valorParametro = ds.Tables[0].Rows[(int)j][(int)i2].ToString();
+											valorParametro = ds.Tables[0].Rows[j][i2].ToString();
 										}
 
 										break;
@@ -167,26 +167,26 @@ namespace MileRix
 									case "Decimal":
 										// cambiar coma por punto
 
-										valorParametro = Strings.Replace(ds.Tables[0].Rows[(int)j][(int)i2].ToString(), ",", ".", 1, -1, CompareMethod.Binary);
+										valorParametro = Strings.Replace(ds.Tables[0].Rows[j][i2].ToString(), ",", ".", 1, -1, CompareMethod.Binary);
 
 										break;
 
 									case "Boolean":
 
 										// convertirlo a 1 o 0 directamente
-										valorParametro = Conversions.ToString(Interaction.IIf(ds.Tables[0].Rows[(int)j][(int)i2].ToString().ToLower() == "true", "1", "0"));
+										valorParametro = Conversions.ToString(Interaction.IIf(ds.Tables[0].Rows[j][i2].ToString().ToLower() == "true", "1", "0"));
 
 										break;
 
 									default:
 
-										valorParametro = ds.Tables[0].Rows[(int)j][(int)i2];
+										valorParametro = ds.Tables[0].Rows[j][i2];
 
 										break;
 
 								}
 
-								if (dr1.IsNull((int)i2))
+								if (dr1.IsNull(i2))
 								{
 									valorParametro = DBNull.Value;
 								}
