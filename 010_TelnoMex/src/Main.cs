@@ -65,10 +65,9 @@ internal sealed class Main
 				}
 			}
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("Main", ex);
 			ProjectData.ClearProjectError();
 		}
@@ -142,10 +141,9 @@ internal sealed class Main
 				SendNotificationMail(CreateMail(strSubject: "DatabaseBackup", MessageError: "No existe procedimiento almacenado SQL_DatabaseBackup", DataBase: cdb.DBName, BackupName: null));
 			}
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("DatabaseBackup", ex, cdb);
 			ProjectData.ClearProjectError();
 		}
@@ -194,10 +192,9 @@ internal sealed class Main
 				SendNotificationMail(CreateMail(strSubject: "DatabaseBackup", MessageError: "No existe procedimiento almacenado SQL_IndexOptimize", DataBase: cdb.DBName, BackupName: null));
 			}
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("IndexOptimize", ex, cdb);
 			ProjectData.ClearProjectError();
 		}
@@ -252,10 +249,9 @@ internal sealed class Main
 				SendNotificationMail(CreateMail(strSubject: "DatabaseBackup", MessageError: "No existe procedimiento almacenado SQL_DatabaseIntegrityCheck", DataBase: cdb.DBName, BackupName: null));
 			}
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("DatabaseIntegrityCheck", ex, cdb);
 			ProjectData.ClearProjectError();
 		}
@@ -306,10 +302,9 @@ internal sealed class Main
 				reader.Close();
 			}
         }
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("DepurarCommandLog", ex, cdb);
 			ProjectData.ClearProjectError();
 		}
@@ -336,10 +331,9 @@ internal sealed class Main
 		{
 			files = System.IO.Directory.GetFiles(cdb.Target, cdb.BackupName + "*.bak");
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("BackupHistoryCheck", ex);
 			ProjectData.ClearProjectError();
 			return;
@@ -353,10 +347,9 @@ internal sealed class Main
 					// A failed delete is only logged, and the loop carries on with the next file.
 					System.IO.File.Delete(file);
 				}
-				catch (Exception exception)
+				catch (Exception ex)
 				{
-					ProjectData.SetProjectError(exception);
-					Exception ex = exception;
+					ProjectData.SetProjectError(ex);
 					WriteException("BackupHistoryCheck", ex);
 					ProjectData.ClearProjectError();
 				}
@@ -379,10 +372,9 @@ internal sealed class Main
 			sqlCommand.CommandTimeout = 0;
 			sqlCommand.ExecuteNonQuery();
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("Exec_Sp_UpdateStats", ex, cdb);
 			ProjectData.ClearProjectError();
 		}
@@ -450,10 +442,9 @@ internal sealed class Main
 				streamReader.Close();
 			}
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			ProjectData.ClearProjectError();
 		}
 		// The sender address is the same configured address, with the company in the display name.
@@ -478,10 +469,9 @@ internal sealed class Main
 		{
 			smtpClient.Send(mail);
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("SendNotificationMail", ex);
 			ProjectData.ClearProjectError();
 		}
@@ -494,10 +484,9 @@ internal sealed class Main
 		{
 			SendHPPTGet("0");
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("BackupWebNotify", ex);
 			ProjectData.ClearProjectError();
 		}
@@ -509,10 +498,9 @@ internal sealed class Main
 		{
 			SendHPPTGet("1");
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("CheckDBWebNotify", ex);
 			ProjectData.ClearProjectError();
 		}
@@ -537,10 +525,9 @@ internal sealed class Main
 					webRequest.Proxy = webProxy;
 				}
 			}
-			catch (Exception exception)
+			catch (Exception ex)
 			{
-				ProjectData.SetProjectError(exception);
-				Exception ex = exception;
+				ProjectData.SetProjectError(ex);
 				ProjectData.ClearProjectError();
 			}
 			// A failed request throws from here. The calling notify method logs it, so the job
@@ -572,10 +559,9 @@ internal sealed class Main
 			// Substring(0) keeps the whole line. For example, "Key=AB" gives "AB".
 			result = result.Substring(checked(result.IndexOf("=") + 1));
 		}
-		catch (Exception exception)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(exception);
-			Exception ex = exception;
+			ProjectData.SetProjectError(ex);
 			WriteException("GetClientKey", ex);
 			ProjectData.ClearProjectError();
 		}
