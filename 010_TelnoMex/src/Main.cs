@@ -432,7 +432,7 @@ internal sealed class Main
 						{
 							true
 						};
-						NewLateBinding.LateCall(RuntimeHelpers.GetObjectValue(RuntimeHelpers.GetObjectValue(mailMessage.To)), null, "Add", args, null, null, copyBack, true);
+						NewLateBinding.LateCall(RuntimeHelpers.GetObjectValue(mailMessage.To), null, "Add", args, null, null, copyBack, true);
 						if (copyBack[0])
 						{
 							line = RuntimeHelpers.GetObjectValue(args[0]);
