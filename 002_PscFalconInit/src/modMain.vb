@@ -59,7 +59,9 @@ Module modMain
             oRegKey.Close()
         Catch
         Finally
-            oRegKey.Dispose()
+            If Not oRegKey Is Nothing Then
+                oRegKey.Dispose()
+            End If
             oReg = Nothing
         End Try
 

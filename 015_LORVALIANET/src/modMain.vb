@@ -27,7 +27,6 @@ Module modMain
         Dim strSerial As String
         Dim stringToHashBytes As Byte()
         Dim appName As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
-        Dim mutexHandle As IntPtr
 
 
         'Open the mutex with given name
