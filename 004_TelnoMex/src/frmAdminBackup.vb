@@ -89,6 +89,7 @@ Public Class frmAdminBackup
                     cfgDB.SendMailErrorMsg = True
                     cfgDB.BackupName = cfgDB.DBName
                 End If
+                Me.strLastSelectedDb = Nothing
                 Me.txtBackupName.Text = cfgDB.BackupName
                 Me.txtTarget.Text = cfgDB.Target
                 ' A stored value outside the control's range raises an exception, caught below,
@@ -150,6 +151,7 @@ Public Class frmAdminBackup
                 Me.lvwDataBase.Items.Item(0).Selected = True
             End If
         End If
+        frm.Dispose()
         frm = Nothing
         Me.Cursor = Cursors.Default
     End Sub

@@ -78,6 +78,26 @@ Public Class AdminBackupTests
         Assert.Equal("otro@example.com", New Config().EMail)
     End Sub
 
+    ' A stored day count outside the window's range shows an error; the fields loaded before it
+    ' are not saved into the database selected before.
+    <Fact>
+    Public Sub Window_ADayCountOutOfRangeSavesNothingIntoThePreviousDatabase()
+        SaveSettings("Ventas")
+        Call New Config().SaveConfigDataBase("Contab", "Contab_bak", "/tmp/Contab", 500, True, False)
+        Dialogs.Answer()
+        Using frm As New TelnoMex.frmAdminBackup
+            frm.Show()
+            Application.DoEvents()
+            Dim list As ListView = Ctl(Of ListView)(frm, "lvwDataBase")
+            list.Items(1).Selected = True
+            Application.DoEvents()
+            list.Items(0).Selected = True
+            Application.DoEvents()
+        End Using
+        Dim ventas As ConfigDB = New Config().GetConfigDB("Ventas")
+        Assert.Equal("Ventas_bak /tmp/Ventas", ventas.BackupName & " " & ventas.Target)
+    End Sub
+
     <Fact>
     Public Sub AddDialog_ListsTheServersDatabasesAndAddsTheCheckedOnesOnce()
         Dim db As String = StandIn.NewDatabase("Admin")
