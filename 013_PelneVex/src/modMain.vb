@@ -156,13 +156,13 @@ Module modMain
                 Dim oWork As New ZalriLio.SQLCompare.Engine.Work
                 oWork.BuildFromDifferences(oDiffs, options, True)
                 If oWork.Warnings.Count > 0 Then
-                    ' The base name is cut at the first dot, so strNombFichero must contain one;
+                    ' The base name is cut at the first dot, so the file name in strNombFichero must contain one;
                     ' "App.v2.snp" gives "App_Warnings.txt". Each run appends a timestamp line and
                     ' then its warnings, so the file grows across runs.
-                    Dim fileWarnings As String = My.Computer.FileSystem.CombinePath(strDirActiva, strNombFichero.Substring(0, strNombFichero.IndexOf(".")) & "_Warnings.txt")
+                    Dim fileWarnings As String = My.Computer.FileSystem.CombinePath(strDirActiva, System.IO.Path.GetFileName(strNombFichero).Substring(0, System.IO.Path.GetFileName(strNombFichero).IndexOf(".")) & "_Warnings.txt")
                     System.IO.File.AppendAllText(fileWarnings, vbCrLf & Now.ToString & vbCrLf)
                     For Each aviso As ZalriLio.SQLCompare.Engine.Message In oWork.Warnings
-                        System.IO.File.AppendAllText(My.Computer.FileSystem.CombinePath(strDirActiva, strNombFichero.Substring(0, strNombFichero.IndexOf(".")) & "_Warnings.txt"), aviso.Text & vbCrLf)
+                        System.IO.File.AppendAllText(fileWarnings, aviso.Text & vbCrLf)
                     Next
                 End If
 
