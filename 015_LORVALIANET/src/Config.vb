@@ -24,6 +24,7 @@ Public Class Config
 			Dim linea As String
 			Dim arrParam() As String
 			oListado = System.IO.File.OpenText("\" & AppPath & "\Alrivan\LorvaLia.NET\LorvaLia.net.cfg")
+			Try
 			Do While oListado.EndOfStream = False
 				linea = oListado.ReadLine
 				If linea <> "" Then
@@ -33,6 +34,9 @@ Public Class Config
 					setValues(arrParam(0), arrParam(1))
 				End If
 			Loop
+			Finally
+				oListado.Close()
+			End Try
 		End If
 	End Sub
 
