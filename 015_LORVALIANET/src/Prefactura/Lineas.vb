@@ -68,6 +68,7 @@ Public Class Lineas
                     End If
                 End While
             End If
+            Return True
 
         Catch se As SQLiteException
 
@@ -158,10 +159,13 @@ Public Class Lineas
             cmd.Parameters.AddWithValue("@Ubic3", linea.Ubic3)
             cmd.Parameters.AddWithValue("@Ubic4", linea.Ubic4)
             cmd.Parameters.AddWithValue("@Ubic5", linea.Ubic5)
-            ' The line is marked prepared before the insert runs, and this call's result is
+            ' The line is marked prepared only after the insert adds a row, and this call's result is
             ' ignored, so the returned value reports only the insert.
-            Call Me.ActualizarPreparado(linea)
-            Return (cmd.ExecuteNonQuery > 0)
+            If cmd.ExecuteNonQuery > 0 Then
+                Call Me.ActualizarPreparado(linea)
+                Return True
+            End If
+            Return False
 
         Catch se As SQLiteException
             MsgBox(se.Message, MsgBoxStyle.Critical, "Prefactura_GuardarCap")
