@@ -224,7 +224,7 @@ Public Class Ubicacion
         MyBase.OnGotFocus(e)
     End Sub
 
-    Private Sub txtCompo_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtCompo_0.KeyDown
+    Private Sub txtCompo_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtCompo_0.KeyDown, txtCompo_1.KeyDown, txtCompo_2.KeyDown, txtCompo_3.KeyDown, txtCompo_4.KeyDown
         MyBase.OnKeyDown(e)
     End Sub
 
