@@ -86,7 +86,7 @@ Public Class clsArticulo
         If ean.Length > 6 Or Not IsNumeric(ean) Or Left(ean, 1) = "-" Then
             Try
                 'busca codigo de barras
-                If ean.Substring(0, 1) = "-" Then
+                If Left(ean, 1) = "-" Then
                     ean = ean.Substring(1, ean.Length - 1)
                     ExceptionFlag = True
                 Else
@@ -127,7 +127,9 @@ Public Class clsArticulo
 
         ' Codigo is still 0 when nothing matched, so this returns False unless an article with
         ' code 0 exists.
+        Dim sEAN As String = Me.EAN
         blnOk = Cargar(Me.Codigo)
+        Me.EAN = sEAN
 
         Return blnOk
     End Function
