@@ -39,9 +39,11 @@ Public Class clsCliente
 
         Finally
 
-            lector.Close()
-            lector.Dispose()
-            cmd.Dispose()
+            If lector IsNot Nothing Then
+                lector.Close()
+                lector.Dispose()
+            End If
+            If cmd IsNot Nothing Then cmd.Dispose()
 
         End Try
 
