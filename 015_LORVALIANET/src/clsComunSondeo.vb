@@ -32,11 +32,11 @@ Public Class clsComunSondeo
             MsgBox(exSQL.Message, MsgBoxStyle.Critical, "Cargar_PorcentDifPVP")
 
         Finally
-            If Not lector.IsClosed Then
+            If lector IsNot Nothing AndAlso Not lector.IsClosed Then
                 lector.Close()
             End If
-            lector.Dispose()
-            lector.Dispose()
+            If lector IsNot Nothing Then lector.Dispose()
+            If SQLCmd IsNot Nothing Then SQLCmd.Dispose()
 
         End Try
 
