@@ -287,12 +287,14 @@ Public Class clsDataBase
             ' UpdateDatabase to work on. Only SQLiteException is caught here, so any other
             ' exception reaches the caller.
             MsgBox(ex.Message, MsgBoxStyle.Critical, "CrearDatabase")
+            If cmd IsNot Nothing Then cmd.Dispose()
+            conAlrivan.Close()
             If System.IO.File.Exists("\" + AppPath + "\Alrivan\LorvaLia.db3") Then
                 System.IO.File.Delete("\" + AppPath + "\Alrivan\LorvaLia.db3")
             End If
         Finally
             ' The connection is closed on both the success and the failure path.
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
             conAlrivan.Close()
         End Try
 
@@ -317,6 +319,7 @@ Public Class clsDataBase
         ' open, and Open throws on an already open connection.
         conAlrivan.ConnectionString = ("Data Source=\" + AppPath + "\Alrivan\LorvaLia.db3")
         conAlrivan.Open()
+        Try
 
 
         Dim SQL As String
@@ -354,6 +357,7 @@ Public Class clsDataBase
             "[Orden] INTEGER PRIMARY KEY AUTOINCREMENT)"
         objCommand = New SQLiteCommand(SQL, conAlrivan)
         objCommand.ExecuteNonQuery()
+        objCommand.Dispose()
 
         SQL = "CREATE TABLE IF NOT EXISTS [Cap_Devoluciones] ( " & _
             "[Terminal] TEXT (15) NOT NULL CONSTRAINT [DF_Cap_Devoluciones_Terminal] DEFAULT (''), " & _
@@ -362,6 +366,7 @@ Public Class clsDataBase
             "[Orden] INTEGER PRIMARY KEY AUTOINCREMENT)"
         objCommand = New SQLiteCommand(SQL, conAlrivan)
         objCommand.ExecuteNonQuery()
+        objCommand.Dispose()
 
         SQL = "CREATE TABLE IF NOT EXISTS [Cap_Gestiones] ( " & _
             "[Terminal] TEXT (15) NOT NULL CONSTRAINT [DF_Cap_Gestiones_Terminal] DEFAULT (''), " & _
@@ -370,6 +375,7 @@ Public Class clsDataBase
             "[Orden] INTEGER PRIMARY KEY AUTOINCREMENT)"
         objCommand = New SQLiteCommand(SQL, conAlrivan)
         objCommand.ExecuteNonQuery()
+        objCommand.Dispose()
 
         ' This table is created with the four balance columns already present. The ImporteBal,
         ' PesoBal, EsBal and EANBalanza checks below therefore add columns only to a table from an
@@ -388,6 +394,7 @@ Public Class clsDataBase
             "[EANBalanza] TEXT (40) NOT NULL CONSTRAINT [DF_Cap_Liquidaciones_EANBalanza] DEFAULT (''))"
         objCommand = New SQLiteCommand(SQL, conAlrivan)
         objCommand.ExecuteNonQuery()
+        objCommand.Dispose()
 
 
         ' This definition stops at Bultos. The six Compra_ and Traspaso_ columns are added further
@@ -884,8 +891,12 @@ Public Class clsDataBase
         objCommand.Dispose()
 
 
-        ' The connection is left closed, so callers must open conAlrivan again before using it.
-        conAlrivan.Close()
+        Finally
+            ' The connection is left closed, so callers must open conAlrivan again before using it.
+            If objReader IsNot Nothing Then objReader.Close()
+            If objCommand IsNot Nothing Then objCommand.Dispose()
+            conAlrivan.Close()
+        End Try
 
 
     End Sub
