@@ -18,14 +18,14 @@ Public Class clsEAN
 		ValorInpar = 0
 		' Odd positions 1 to 11 and even positions 2 to 12 are summed; longer codes weight the
 		' even sum by 3, 8-character codes the odd sum.
-		Do While i <= 11
+		Do While i <= 11 AndAlso i <= Len(strEAN)
 			ValorInpar = ValorInpar + CType(Mid(strEAN, i, 1), Integer)
 			i = i + 2
 		Loop
 
 		i = 2
 		ValorPar = 0
-		Do While i <= 12
+		Do While i <= 12 AndAlso i <= Len(strEAN)
 			ValorPar = ValorPar + CType(Mid(strEAN, i, 1), Integer)
 			i = i + 2
 		Loop
