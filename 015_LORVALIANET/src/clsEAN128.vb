@@ -47,8 +47,9 @@ Public Class clsEAN128
 					' rules.
 					FechaCaducidad = Date.ParseExact(strCopiaEAN.Substring(4, 2) & "/" & strCopiaEAN.Substring(2, 2) & "/" & strCopiaEAN.Substring(0, 2), "dd/MM/yy", New System.Globalization.CultureInfo("es-ES"))
 				Catch
-					' On failure FechaCaducidad keeps its earlier value, and the six digits
+					' On failure FechaCaducidad is cleared, and the six digits
 					' are still skipped below.
+					FechaCaducidad = Nothing
 					MessageBox.Show("Se debe configurar el capturador con fecha estilo español.", "¡ATENCION!")
 				End Try
 				strCopiaEAN = strCopiaEAN.Substring(6)
@@ -151,11 +152,12 @@ Public Class clsEAN128
 	End Sub
 
 	''' <summary>
-	''' EANArticulo is reset here, but Lote and FechaCaducidad keep values from earlier calls.
+	''' EANArticulo and Lote are reset here, but FechaCaducidad keeps values from earlier calls.
 	''' </summary>
 	Public Sub devDatosEAN128()
 		strCopiaEAN = EAN128
 		EANArticulo = String.Empty
+		Lote = String.Empty
 		Do While Len(strCopiaEAN) > 0
 			valorIdentificador(strCopiaEAN.Substring(0, 2))
 		Loop
