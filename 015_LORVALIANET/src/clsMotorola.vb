@@ -26,9 +26,10 @@ Public Class clsMotorola
 
             ' A write failure also reaches the Catch and clears the result, so the serial is
             ' returned only if the file is saved.
-            Dim textWriter As New System.IO.StreamWriter("\" & AppPath & "\Alrivan\LorvaLia.NET\serial.txt", False)
-            textWriter.WriteLine(strSerial.ToString())
-            textWriter.Close()
+            Using textWriter As New System.IO.StreamWriter("\" & AppPath & "\Alrivan\LorvaLia.NET\serial.txt", False)
+                textWriter.WriteLine(strSerial.ToString())
+                textWriter.Close()
+            End Using
         Catch ex As Exception
             DevNSerie = String.Empty
         End Try
