@@ -43,8 +43,10 @@ Public Class clsProveedor
 			Call MsgBox(ex.Message, MsgBoxStyle.Critical, "clsProveedor::Cargar")
 
 		Finally
-			rstData.Close()
-			rstData.Dispose()
+			If rstData IsNot Nothing Then
+				rstData.Close()
+				rstData.Dispose()
+			End If
 			rst.Dispose()
 		End Try
 
