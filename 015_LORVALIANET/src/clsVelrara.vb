@@ -26,8 +26,11 @@ Public Class clsVelrara
 			Next
 
 			sr = New IO.StreamWriter("\" & AppPath & "\Alrivan\LorvaLia.NET\serial.txt", False)
-			sr.WriteLine(strNumSerie)
-			sr.Close()
+			Try
+				sr.WriteLine(strNumSerie)
+			Finally
+				sr.Close()
+			End Try
 			DevNSerie = strNumSerie
 		Catch ex As Exception
 			' Any failure, including the file write, returns an empty string.
