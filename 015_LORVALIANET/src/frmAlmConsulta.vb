@@ -63,7 +63,7 @@ Public Class frmAlmConsulta
     Private Sub frmAlmConsulta_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyCode
             Case Keys.Escape, Keys.F2
-                cmdCancelar_Click(sender, e)
+                If Not (e.KeyCode = Keys.Escape AndAlso DataGrid1.Focused) Then cmdCancelar_Click(sender, e)
             Case Keys.Tab
                 e.Handled = True
             Case Keys.F1
@@ -102,6 +102,7 @@ Public Class frmAlmConsulta
 
     Private Sub cmdAceptar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAceptar.Click
         ' Column 0 is Codigo.
+        If DataGrid1.CurrentRowIndex < 0 Then Exit Sub
         Almacen = DataGrid1.Item(DataGrid1.CurrentRowIndex, 0)
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
