@@ -92,12 +92,23 @@ Public Class frmAlmacen_Actual
         Dim cmdAlmacen As SQLiteCommand = Nothing
         Dim strSql As String = Nothing
 
+        If Not bolAlmExiste Then
+            Cargar_Almacen()
+            Exit Sub
+        End If
+
         ' Val turns the text into a number, so "007" is stored as 7 and an empty box as 0. The
         ' UPDATE has no WHERE, so it applies to every row in Empresas.
         strSql = "UPDATE Empresas SET Almacen_Inventario=" & Val(txtAlmacen.Text)
-        cmdAlmacen = New SQLiteCommand(strSql, conAlrivanM)
-        cmdAlmacen.ExecuteNonQuery()
-        Me.Close()
+        Try
+            cmdAlmacen = New SQLiteCommand(strSql, conAlrivanM)
+            cmdAlmacen.ExecuteNonQuery()
+            Me.Close()
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
+        Finally
+            If cmdAlmacen IsNot Nothing Then cmdAlmacen.Dispose()
+        End Try
 
     End Sub
 
@@ -129,9 +140,9 @@ Public Class frmAlmacen_Actual
             txtAlmacen.Focus()
         Finally
 
-            If Not rdoExiste.IsClosed Then rdoExiste.Close()
-            rdoExiste.Dispose()
-            cdoExiste.Dispose()
+            If rdoExiste IsNot Nothing AndAlso Not rdoExiste.IsClosed Then rdoExiste.Close()
+            If rdoExiste IsNot Nothing Then rdoExiste.Dispose()
+            If cdoExiste IsNot Nothing Then cdoExiste.Dispose()
         End Try
 
     End Function
@@ -189,9 +200,9 @@ Public Class frmAlmacen_Actual
             txtAlmacen.Focus()
         Finally
 
-            If Not rdoResults.IsClosed Then rdoResults.Close()
-            rdoResults.Dispose()
-            cdoResults.Dispose()
+            If rdoResults IsNot Nothing AndAlso Not rdoResults.IsClosed Then rdoResults.Close()
+            If rdoResults IsNot Nothing Then rdoResults.Dispose()
+            If cdoResults IsNot Nothing Then cdoResults.Dispose()
 
         End Try
 
