@@ -202,7 +202,7 @@ Public Class frmArticulos
         ' An empty read is ignored.
         If lec <> vbNullString Then
             'Display the data 
-            If codeID = 8 Then blnForzarEAN = False
+            If codeID = 8 Then blnForzarEAN = True
             txtArtCodigo.Text = lec
             CompArticulo(blnForzarEAN)
         End If
