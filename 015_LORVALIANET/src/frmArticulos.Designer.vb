@@ -4,6 +4,9 @@ Partial Class frmArticulos
 
     'Form overrides dispose to clean up the component list.
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso Laser IsNot Nothing Then
+            Laser.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
