@@ -196,6 +196,7 @@ Public Class frmArticulos
                     ' Zero rows updated means this terminal has no row for the article yet, so one
                     ' is inserted with 1 unit. Later presses add 1 to that row.
                     If oCmd.ExecuteNonQuery() = 0 Then
+                        oCmd.Dispose()
                         oCmd = New SQLiteCommand
                         oCmd.Connection = conAlrivan
                         oCmd.CommandText = "INSERT INTO Cap_Gestiones (Terminal, Cod_Articulo, Unidades) " & _
