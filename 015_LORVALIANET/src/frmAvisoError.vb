@@ -86,6 +86,7 @@ Public Class frmAvisoError
             mySQL2 = "UPDATE Articulos_CBarras_Competencia SET Cod_Articulo =  " & codArticulo.ToString() & " WHERE Cod_Barras = @EAN"
 
             ' A este Objeto se le pasa como parámetros la instrucción SQL y la conexión a la Base de Datos.
+            cmd2.Dispose()
             cmd2 = New SQLiteCommand(mySQL2, conAlrivanM)
             cmd2.Parameters.AddWithValue("@EAN", If(EAN, ""))
 
