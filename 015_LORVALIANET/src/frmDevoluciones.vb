@@ -197,6 +197,7 @@ Public Class frmDevoluciones
                         If dbcQuery.ExecuteNonQuery() = 0 Then
                             strSQL = "INSERT INTO Cap_Devoluciones (Terminal, Cod_Articulo, Unidades)" & _
                                      " VALUES (@Terminal, @CodArticulo, " & Replace(txtUnidades.Text, ",", ".") & ")"
+                            dbcQuery.Dispose()
                             dbcQuery = New SQLiteCommand(strSQL, conAlrivan)
                             dbcQuery.Parameters.AddWithValue("@Terminal", strNSerial)
                             dbcQuery.Parameters.AddWithValue("@CodArticulo", txtArtCodigo.Text.Trim)
