@@ -78,12 +78,10 @@ Public Class frmEntradas_2
 
                 If Not strCod = "" Then
                     ' A code with a leading dot becomes the article's internal code when that code
-                    ' is above zero. Otherwise the dot is dropped before querying the totals.
+                    ' is above zero. Otherwise the dot is kept, as the line is saved with it.
                     If Mid(strCod, 1, 1) = "." Then
                         If clsArt.Codigo > 0 Then
                             strCod = clsArt.Codigo.ToString
-                        Else
-                            strCod = Mid(strCod, 2, Len(strCod) - 1)
                         End If
                     End If
                 End If
@@ -99,6 +97,7 @@ Public Class frmEntradas_2
                 ' save uses that code rather than the scanned one.
                 If clsArt.TipoBalanza > 0 Then
                     txtArtCodigo.Text = clsArt.Codigo.ToString
+                    strCod = clsArt.Codigo.ToString
                 End If
                 'Controla si el artículo es de reposición central si la política de reposición
                     'es prohibir entradas de compras.
@@ -320,9 +319,9 @@ Public Class frmEntradas_2
                 End If
                 ' Empty fields become "0" so CDec does not throw. This rewrites the units-per-box
                 ' label on screen as well.
-                If txtBultos.Text.Trim = "" Then txtBultos.Text = "0"
+                If txtBultos.Text.Trim = "" Or txtBultos.Text.Trim = "-" Then txtBultos.Text = "0"
                 If lblUxC.Text.Trim = "" Then lblUxC.Text = "0"
-                If txtUnidades.Text.Trim = "" Then txtUnidades.Text = "0"
+                If txtUnidades.Text.Trim = "" Or txtUnidades.Text.Trim = "-" Then txtUnidades.Text = "0"
                 ' Total units for the line are boxes times units per box plus loose units. For
                 ' example, 2 boxes × 12 + 5 gives 29, and a return of -2 boxes × 12 + 0 gives -24.
                 dblCant = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(txtUnidades.Text)
@@ -907,7 +906,17 @@ Public Class frmEntradas_2
                 Me.txtDia.Focus()
                 MessageBox.Show("La fecha de caducidad es obligatoria.", "¡ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Else
-                dat = New Date(CInt(Me.txtAño.Text), CInt(Me.txtMes.Text), CInt(Me.txtDia.Text))
+                Try
+                    dat = New Date(CInt(Me.txtAño.Text), CInt(Me.txtMes.Text), CInt(Me.txtDia.Text))
+                Catch ex As Exception
+                    Me.txtDia.Text = Nothing
+                    Me.txtMes.Text = Nothing
+                    Me.txtAño.Text = Nothing
+                    Validar_LoteCaducidad = False
+                    Me.txtDia.Focus()
+                    MessageBox.Show("La fecha de caducidad es obligatoria.", "¡ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                    Exit Function
+                End Try
 
                 If dat < Today Then 'CADUCADO
                     Validar_LoteCaducidad = False
