@@ -114,6 +114,7 @@ Public Class frmEntradas_2_Ubic
                     ' Scale articles show their internal code, so the later insert stores that
                     ' code instead of the typed text.
                     Me.txtArtCodigo.Text = clsArt.Codigo.ToString
+                    articulo = clsArt.Codigo.ToString
                 End If
 
                 ' And binds tighter than Or, so this reads Baja Or Bloqueo Or (ControlArticuloProv
@@ -203,7 +204,7 @@ Public Class frmEntradas_2_Ubic
 
         ' Scale articles with fixed units get them prefilled. Otherwise units start empty.
         If clsArt.TipoBalanza > 0 And clsArt.UnidadesBalanza > 0 Then
-            Me.txtUnidades.Text = clsArt.UnidadesBalanza.ToString
+            Me.txtUnidades.Text = clsArt.UnidadesBalanza.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             Me.txtUnidades.Text = vbNullString
         End If
@@ -415,7 +416,7 @@ Public Class frmEntradas_2_Ubic
 
                 ' Total units are boxes times units per box plus loose units. For example, 3
                 ' boxes, UxC 12 and 5 units give 41. Boxes toggled to -2 with 0 units give -24.
-                lngUnid = (CDec(Me.txtBultos.Text) * CDec(Me.lblUxC.Text)) + CDec(Me.txtUnidades.Text)
+                lngUnid = (CDec(Me.txtBultos.Text) * CDec(Me.lblUxC.Text)) + Decimal.Parse(Me.txtUnidades.Text, System.Globalization.CultureInfo.InvariantCulture)
 
                 ' No permitir rectificaciones en negativo
                 If lngUnid < 0 Then
@@ -917,17 +918,17 @@ Public Class frmEntradas_2_Ubic
 
     ''' <summary>
     ''' A location label carries its components separated by "."; for example "A.03.2.1.5" fills A,
-    ''' 03, 2, 1, 5. The label needs a part for every enabled component, or indexing partes fails.
+    ''' 03, 2, 1, 5. An enabled component with no part in the label is left empty.
     ''' Disabled components keep their value.
     ''' </summary>
     Private Sub setUbicBarras(ByVal strData As String)
         Dim partes() As String
         partes = Split(strData, ".")
         If Me.txtUbicacion.txtCompo_0.Enabled Then Me.txtUbicacion.txtCompo_0.Text = partes(0)
-        If Me.txtUbicacion.txtCompo_1.Enabled Then Me.txtUbicacion.txtCompo_1.Text = partes(1)
-        If Me.txtUbicacion.txtCompo_2.Enabled Then Me.txtUbicacion.txtCompo_2.Text = partes(2)
-        If Me.txtUbicacion.txtCompo_3.Enabled Then Me.txtUbicacion.txtCompo_3.Text = partes(3)
-        If Me.txtUbicacion.txtCompo_4.Enabled Then Me.txtUbicacion.txtCompo_4.Text = partes(4)
+        If Me.txtUbicacion.txtCompo_1.Enabled Then Me.txtUbicacion.txtCompo_1.Text = If(UBound(partes) >= 1, partes(1), "")
+        If Me.txtUbicacion.txtCompo_2.Enabled Then Me.txtUbicacion.txtCompo_2.Text = If(UBound(partes) >= 2, partes(2), "")
+        If Me.txtUbicacion.txtCompo_3.Enabled Then Me.txtUbicacion.txtCompo_3.Text = If(UBound(partes) >= 3, partes(3), "")
+        If Me.txtUbicacion.txtCompo_4.Enabled Then Me.txtUbicacion.txtCompo_4.Text = If(UBound(partes) >= 4, partes(4), "")
 
         If ValidarUbic() Then
             If Me.txtBultos.Enabled Then
@@ -1181,7 +1182,18 @@ Public Class frmEntradas_2_Ubic
                 MessageBox.Show("La fecha de caducidad es obligatoria.", "¡ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                 Exit Function
             Else
-                Dim fecha As New DateTime(CInt(Me.txtAño.Text), CInt(Me.txtMes.Text), CInt(Me.txtDia.Text))
+                Dim fecha As DateTime
+                Try
+                    fecha = New DateTime(CInt(Me.txtAño.Text), CInt(Me.txtMes.Text), CInt(Me.txtDia.Text))
+                Catch ex As Exception
+                    Validar_LoteCaducidad = False
+                    Me.txtDia.Text = Nothing
+                    Me.txtMes.Text = Nothing
+                    Me.txtAño.Text = Nothing
+                    Me.txtDia.Focus()
+                    MessageBox.Show("La fecha de caducidad no es válida.", "¡ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                    Exit Function
+                End Try
 
                 If fecha < DateTime.Today Then
                     Validar_LoteCaducidad = False
