@@ -28,6 +28,8 @@ Public Class frmEtiquetas
 
         strSql = Nothing
         dblUds = 0
+        com = Nothing
+        dL = Nothing
 
         Try
             ' ** Comprobamos que no sea un código repetido
@@ -101,6 +103,14 @@ Public Class frmEtiquetas
             End If
         Catch ex As SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
+        Finally
+            If dL IsNot Nothing Then
+                dL.Close()
+                dL.Dispose()
+            End If
+            If com IsNot Nothing Then
+                com.Dispose()
+            End If
         End Try
 
         ' This runs outside the Try, so it also runs after a database error.
