@@ -13,6 +13,7 @@ Public Class frmFacturacion
     Private clsMed As New clsUMedida
     Private mstrCodBarraAnterior As String
     Private mblnEvitarCodBarrasContinuos As Boolean
+    Private mblnArticuloExiste As Boolean
     Private clsEAN128 As clsEAN128
 
 #Region " Windows Form Designer generated code "
@@ -27,9 +28,10 @@ Public Class frmFacturacion
         Dim bolArticulo As Boolean
         'EVITAR CODIGOS CONTINUOS
         Try
-            ' The same code read twice in a row is refused as a double read. Clearing the memory
+            mblnArticuloExiste = False
+            ' When configured, the same code read twice in a row is refused as a double read. Clearing the memory
             ' lets the next identical entry through, so the operator can repeat it on purpose.
-            If mstrCodBarraAnterior = txtArtCodigo.Text.Trim Then
+            If mblnEvitarCodBarrasContinuos AndAlso mstrCodBarraAnterior = txtArtCodigo.Text.Trim Then
                 SonidoLecturaError()
                 mstrCodBarraAnterior = ""
                 MsgBox("Error de lectura. Por favor, repita la captura.", MsgBoxStyle.Critical, "LorvaLia.NET")
@@ -47,6 +49,7 @@ Public Class frmFacturacion
                 txtAcum.Text = Nothing
                 txtBultosAcum.Text = Nothing
                 bolArticulo = True
+                mblnArticuloExiste = True
                 ' For example, 1.5 shows as "1.500" and 0.25 as "0.250".
                 lblMedida.Text = Format(clsArt.Medida, "###0.000")
                 If clsArt.UMedida > 0 Then
@@ -177,9 +180,9 @@ Public Class frmFacturacion
 
             Case Chr(Keys.Enter)
                 e.Handled = True
-                ' A line is saved only with an article code and at least one quantity. A missing
+                ' A line is saved only with a found article code and at least one quantity. A missing
                 ' quantity becomes "0".
-                If txtArtCodigo.Text <> Nothing And _
+                If txtArtCodigo.Text <> Nothing And mblnArticuloExiste And _
                     (txtBultos.Text <> Nothing Or txtUnidades.Text <> Nothing) Then
                     Try
 
@@ -233,9 +236,12 @@ Public Class frmFacturacion
                     Catch exSQLLite As Data.SQLite.SQLiteException
                         MsgBox(exSQLLite.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
 
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
+
                     Finally
-                        ' cmd is created only when the order code was accepted, hence the guard.
-                        If bolErrorCodPedido = False Then cmd.Dispose()
+                        ' cmd is created only when the order code was accepted and the quantities converted, hence the guard.
+                        If cmd IsNot Nothing Then cmd.Dispose()
                     End Try
 
                     ' After a save, customer and order are locked so later lines go to them.
@@ -429,7 +435,7 @@ Public Class frmFacturacion
         Dim objCaja As TextBox = CType(sender, TextBox)
         objCaja.BackColor = Color.Yellow
         If bolClienteExiste = False Then
-            objCaja.Focus()
+            txtCliente.Focus()
         End If
     End Sub
 

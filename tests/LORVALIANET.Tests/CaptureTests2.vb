@@ -18,6 +18,21 @@ Public Class CaptureTests2
         Assert.Equal("PDA-0042 7 1001 1 8 123456", Rows(capture, "SELECT Terminal, Cod_Cliente, Cod_Articulo, Bultos, Unidades, Cod_Pedido FROM Cap_Facturacion"))
     End Sub
 
+    ' A code that is no article saves no line, and the same article read twice running is taken
+    ' when EvitarCodBarrasContinuos is off.
+    <Fact>
+    Public Sub Facturacion_NoLineForAnUnknownCode_AndARepeatedReadTaken()
+        Dim f As frmFacturacion = Shown(New frmFacturacion)
+        Keys(f, "7", "{Return}", "2000001234563", "{Return}", "999999", "{Return}", "3", "{Return}")
+        Assert.Equal("", Rows(capture, "SELECT * FROM Cap_Facturacion"))
+
+        f.txtArtCodigo.Focus()
+        Keys(f, "1001", "{Return}")
+        f.txtArtCodigo.Focus()
+        Keys(f, "1001", "{Return}")
+        Assert.DoesNotContain("Error de lectura. Por favor, repita la captura.", Dialogs.Seen)
+    End Sub
+
     ' With locations, as in frmFacturacion, an order number longer than 10 digits is refused
     ' and nothing is saved.
     <Fact>
