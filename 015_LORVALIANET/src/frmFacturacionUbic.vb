@@ -413,7 +413,7 @@ Public Class frmFacturacionUbic
             ctrW.BackColor = Drawing.Color.Yellow
 
             If bolClienteExiste = False Then
-                ctrW.Focus()
+                Me.txtCliente.Focus()
             End If
 
         End If
@@ -546,8 +546,12 @@ Public Class frmFacturacionUbic
 
                     Catch SqlError As SQLiteException
                         MsgBox(SqlError.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "LorvaLia.NET")
+                    Catch excError As Exception
+                        MsgBox(excError.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "LorvaLia.NET")
                     Finally
-                        Comando.Dispose()
+                        If Comando IsNot Nothing Then
+                            Comando.Dispose()
+                        End If
                     End Try
 
                     BorrarPantalla()
