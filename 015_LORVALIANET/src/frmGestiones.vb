@@ -146,7 +146,7 @@ Partial Public Class frmGestiones
                 'hacemos que si no tiene algo lo pongamos a uno
                 If txtUnidades.Text = String.Empty Then txtUnidades.Text = 1
                 ' A zero count writes nothing, but the screen is still cleared below.
-                If txtArtCodigo.Text <> Nothing And Convert.ToDecimal(txtUnidades.Text) <> 0 Then
+                If txtArtCodigo.Text <> Nothing AndAlso IsNumeric(txtUnidades.Text) AndAlso Convert.ToDecimal(txtUnidades.Text) <> 0 Then
                     Dim objCommand As SQLite.SQLiteCommand = Nothing
                     Try
                         objCommand = New SQLite.SQLiteCommand
@@ -162,6 +162,7 @@ Partial Public Class frmGestiones
                         ' Update first and insert only when no row matched. This keeps one row per
                         ' terminal and code, holding the running total.
                         If objCommand.ExecuteNonQuery() = 0 Then
+                            objCommand.Dispose()
                             objCommand = New SQLite.SQLiteCommand
                             objCommand.Connection = conAlrivan
                             objCommand.CommandText = "INSERT INTO Cap_Gestiones (Terminal, Cod_Articulo, Unidades) " & _
