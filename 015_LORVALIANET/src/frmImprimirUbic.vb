@@ -129,6 +129,7 @@ Public Class frmImprimirUbic
             While SQLReader.Read
                 Ubic = SQLReader.GetString(0) & "." & SQLReader.GetString(1) & "." & SQLReader.GetString(2) & "." & SQLReader.GetString(3) & "." & SQLReader.GetString(4)
                 Me.lstUbicaciones.Items.Add(Ubic)
+                blnExist = True
             End While
 
 
@@ -158,11 +159,11 @@ Public Class frmImprimirUbic
     Private Sub frmImprimirUbic_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Try
             ' The listener is stopped before dispose, and the database is closed in between.
-            If dcdEvent.IsListening Then
+            If dcdEvent IsNot Nothing AndAlso dcdEvent.IsListening Then
                 dcdEvent.StopScanListener()
             End If
             CloseDatabase()
-            dcdEvent.Dispose()
+            If dcdEvent IsNot Nothing Then dcdEvent.Dispose()
             dcdEvent = Nothing
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
@@ -241,6 +242,7 @@ Public Class frmImprimirUbic
                 sData = hDcd.ReadString(e.RequestID, iCodeId)
             Catch ex As Exception
                 MessageBox.Show("Error reading string!")
+                mblnFlag = False
                 Return
             End Try
 
