@@ -130,6 +130,7 @@ Public Class frmInventario
 
                 lblArtNombre.Text = "EL ARTÍCULO NO EXISTE"
                 lblArtNombre.ForeColor = Color.Red
+                bolNoInventario = True
                 SonidoLecturaError()
 
             End If
@@ -205,7 +206,7 @@ Public Class frmInventario
                 If txtUnidades.Text.Trim = "" Then txtUnidades.Text = "0"
                 ' Total units equals boxes times units per box plus loose units. For example, 3
                 ' boxes × 12 + 5 = 41. Empty fields count as 0.
-                dblUnidades = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(txtUnidades.Text)
+                dblUnidades = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(Val(txtUnidades.Text))
                 ' A zero total is not saved.
                 If dblUnidades = 0 Then
                     SonidoLecturaError()
@@ -414,8 +415,10 @@ Public Class frmInventario
             MsgBox(exc.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OKOnly, "DevNombrePlantilla")
             Exit Sub
         Finally
-            If drEmpresas.IsClosed = False Then drEmpresas.Close()
-            drEmpresas.Dispose()
+            If drEmpresas IsNot Nothing Then
+                If drEmpresas.IsClosed = False Then drEmpresas.Close()
+                drEmpresas.Dispose()
+            End If
             cmdEmpresas.Dispose()
         End Try
 
