@@ -230,6 +230,11 @@ Public Class frmInventarioUbic
                     txtUnidades.Text = "0"
                 End If
 
+                If Not IsNumeric(txtUnidades.Text) Then
+                    modMain.SonidoLecturaError()
+                    txtUnidades.Text = ""
+                    Exit Sub
+                End If
                 ' Every count is stored in Unidades as its total in units, with the boxes also
                 ' kept apart in Bultos. For example, 3 boxes with 12 units per box plus 5 loose
                 ' units gives 3 * 12 + 5 = 41.
@@ -547,6 +552,7 @@ Public Class frmInventarioUbic
         Dim strCod() As String
 
         strCod = Split(strData, ".")
+        If UBound(strCod) < 4 Then ReDim Preserve strCod(4)
         If txtUbicacion.txtCompo_0.Enabled Then txtUbicacion.txtCompo_0.Text = strCod(0)
         If txtUbicacion.txtCompo_1.Enabled And strCod.Length > 1 Then txtUbicacion.txtCompo_1.Text = strCod(1)
         If txtUbicacion.txtCompo_2.Enabled And strCod.Length > 2 Then txtUbicacion.txtCompo_2.Text = strCod(2)
