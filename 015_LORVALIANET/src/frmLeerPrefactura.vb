@@ -114,6 +114,10 @@ Public Class frmLeerPrefactura
 
         clsEAN128 = Nothing
         aLineas = Nothing
+        If hDcd IsNot Nothing Then
+            hDcd.Dispose()
+            hDcd = Nothing
+        End If
         CloseDatabase()
 
     End Sub
@@ -140,7 +144,7 @@ Public Class frmLeerPrefactura
     Private Sub frmLeerPrefactura_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
     Handles Me.KeyUp
 
-        If e.KeyCode = Keys.F8 Then
+        If e.KeyCode = Keys.F8 AndAlso hDcd IsNot Nothing Then
             InitScan()
             MsgBox("Scan init")
         End If
@@ -182,7 +186,7 @@ Public Class frmLeerPrefactura
         If dataStr <> Nothing Then
             'lblCodigoArticulo no admite lectura de códigos de barra
             'continuos si ya se ha leido uno con anterioridad
-            If mblnEvitarCodBarrasContinuos And (mstrCodBarraAnterior = txtCodigoPrefactura.Text.Trim) Then
+            If mblnEvitarCodBarrasContinuos And (mstrCodBarraAnterior = dataStr.Trim) Then
                 'Lectura Incorrecta
                 SonidoLecturaError()
 
@@ -252,6 +256,8 @@ Public Class frmLeerPrefactura
 
             End If
 
+        Else
+            oFrm.Dispose()
         End If
 
     End Sub
