@@ -234,6 +234,7 @@ Public Class frmLiquidaciones
                                 cmd.Parameters.AddWithValue("@Mes", Me.txtMes.Text.Trim)
                                 cmd.Parameters.AddWithValue("@Dia", txtDia.Text.Trim)
                                 If cmd.ExecuteNonQuery() = 0 Then
+                                    cmd.Dispose()
                                     cmd = New SQLiteCommand
                                     cmd.Connection = conAlrivan
                                     cmd.CommandText = "INSERT INTO Cap_Liquidaciones (Terminal, Cod_Articulo, Anio, Mes, Dia, Unidades) VALUES (@Terminal, @CodArticulo, @Anio, @Mes, @Dia, @Unidades)"
