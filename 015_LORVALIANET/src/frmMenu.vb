@@ -49,7 +49,7 @@ Public Class frmMenu
                     ' Only the first Empresas row is used.
                     If rdrParams.Read() Then
                         ControlArticuloProv = CBool(rdrParams("TER_ControlArticulosProv"))
-                        If CInt(rdrParams("Almacen_Inventario")) > 0 Then ControlUbicaciones = CBool(rdrParams("ControlUbicacion"))
+                        If CInt(rdrParams("Almacen_Inventario")) > 0 Then ControlUbicaciones = Not IsDBNull(rdrParams("ControlUbicacion")) AndAlso CBool(rdrParams("ControlUbicacion"))
                     End If
                 End If
             Catch ex As SQLiteException
@@ -188,6 +188,7 @@ Public Class frmMenu
         Dim keyOpcion As Int32, opcId As Int64, idx As Int32
         ' KeyCode - 48 turns the digit keys into 0..9 (Keys.D0 is 48). The form sees keys before
         ' the focused button because KeyPreview is on.
+        If e.KeyCode < Keys.D0 OrElse e.KeyCode > Keys.D9 Then Exit Sub
         keyOpcion = (intPageIndex * 10) + (e.KeyCode - 48)
         For idx = 0 To Opciones.Length - 1
             If Not Opciones(idx) Is Nothing Then
@@ -420,7 +421,7 @@ Public Class frmMenu
 
                 If rdrParams.Read() Then
                     If CInt(rdrParams("Almacen_Inventario")) > 0 Then
-                        ControlUbicaciones = CBool(rdrParams("ControlUbicacion"))
+                        ControlUbicaciones = Not IsDBNull(rdrParams("ControlUbicacion")) AndAlso CBool(rdrParams("ControlUbicacion"))
                     End If
                 End If
             Catch ex As SQLiteException
@@ -437,6 +438,7 @@ Public Class frmMenu
         ' Without location control on the inventory warehouse, the movement form is not opened.
         If ControlUbicaciones = False Then
             MsgBox("El almacén actual no tiene control de ubicación.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "LorvaLia.NET")
+            frmUbicaciones.Dispose()
             Exit Sub
         End If
         frmUbicaciones.ShowDialog()

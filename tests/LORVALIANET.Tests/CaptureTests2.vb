@@ -178,6 +178,14 @@ Public Class CaptureTests2
         Assert.Equal("PDA-0042 900 1001 6", Rows(capture, "SELECT Terminal, Cod_Pedido, Cod_Articulo, Unidades FROM Cap_PrepararPedido_Online"))
     End Sub
 
+    ' The company's inventory warehouse has no row in Almacenes: the menu still loads.
+    <Fact>
+    Public Sub Menu_LoadsWhenTheInventoryWarehouseIsMissing()
+        Exec(master, "UPDATE Empresas SET Almacen_Inventario = 99")
+        Dim f As frmMenu = Shown(New frmMenu)
+        Assert.True(f.Visible)
+    End Sub
+
     ' CONFIGURACION: the battery and the version shown; 1 sets the company's current warehouse.
     <Fact>
     Public Sub Configuracion_ShowsBatteryAndVersion_AndSetsTheCurrentWarehouse()
