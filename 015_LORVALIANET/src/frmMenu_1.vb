@@ -83,6 +83,7 @@ Partial Public Class frmMenu_1
         Me.BringToFront()
         Call OpenDatabase()
 
+        Try
         If conAlrivanM.State = ConnectionState.Open Then
             Try
                 ' Reset before the query so a missing row or a failed read leaves it False.
@@ -98,7 +99,7 @@ Partial Public Class frmMenu_1
                     ' Only the first company row is read. ControlUbicacion comes from a LEFT JOIN
                     ' and is read only when an inventory warehouse is set (code above zero);
                     ' otherwise it stays False.
-                    If CInt(reader("Almacen_Inventario")) > 0 Then ControlUbicaciones = reader("ControlUbicacion")
+                    If reader("Almacen_Inventario") IsNot DBNull.Value AndAlso reader("ControlUbicacion") IsNot DBNull.Value AndAlso CInt(reader("Almacen_Inventario")) > 0 Then ControlUbicaciones = reader("ControlUbicacion")
                 End If
             Catch ex As System.Data.SQLite.SQLiteException
                 ' On a SQLite error, article control falls back to off.
@@ -108,13 +109,16 @@ Partial Public Class frmMenu_1
                     reader.Close()
                     reader.Dispose()
                 End If
+                If com IsNot Nothing Then com.Dispose()
             End Try
         End If
 
+        Finally
         ' The database is closed on every path, whether or not it opened.
         Call CloseDatabase()
         ' Restart checks start only after settings are loaded, then run every 2000 ms.
         tmrCheck.Enabled = True
+        End Try
 
     End Sub
 
