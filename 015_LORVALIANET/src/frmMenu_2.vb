@@ -47,9 +47,9 @@ Public Class frmMenu_2
                 If rs.Read() Then
                     ControlArticuloProv = CBool(rs("TER_ControlArticulosProv"))
                     ' The LEFT JOIN gives a null ControlUbicacion when no warehouse matches, so it
-                    ' is read only when Almacen_Inventario is above zero; otherwise the False
-                    ' default stays.
-                    If CInt(rs("Almacen_Inventario")) > 0 Then ControlUbicaciones = CBool(rs("ControlUbicacion"))
+                    ' is read only when Almacen_Inventario is above zero and the value is not null;
+                    ' otherwise the False default stays.
+                    If CInt(rs("Almacen_Inventario")) > 0 AndAlso Not IsDBNull(rs("ControlUbicacion")) Then ControlUbicaciones = CBool(rs("ControlUbicacion"))
                 End If
 
             Catch ex As System.Data.SQLite.SQLiteException
@@ -62,6 +62,10 @@ Public Class frmMenu_2
                 If rs IsNot Nothing Then
                     rs.Close()
                     rs.Dispose()
+                End If
+
+                If cmd IsNot Nothing Then
+                    cmd.Dispose()
                 End If
 
             End Try
