@@ -164,7 +164,7 @@ Public Class frmMenu_3
                     ' Only a positive stock warehouse code updates the flag; a zero code leaves it
                     ' as it was.
                     If CType(sqlRead("Almacen_Inventario"), Integer) > 0 Then
-                        ControlUbicaciones = CType(sqlRead("ControlUbicacion"), Boolean)
+                        ControlUbicaciones = Not IsDBNull(sqlRead("ControlUbicacion")) AndAlso CType(sqlRead("ControlUbicacion"), Boolean)
                     End If
                 End If
             Catch sqlEx As SQLiteException
@@ -182,6 +182,8 @@ Public Class frmMenu_3
         ' Location moves open only when the flag is set; otherwise the user just gets a warning.
         If Not ControlUbicaciones Then
             MsgBox("El almacén actual no tiene control de ubicación.", MsgBoxStyle.Exclamation, "LorvaLia.NET")
+            frmM.Dispose()
+            frmM = Nothing
         Else
             frmM.ShowDialog()
             frmM.Dispose()
