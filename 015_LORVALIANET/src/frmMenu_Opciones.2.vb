@@ -290,11 +290,11 @@ Public Class frmMenu_Opciones
         Dim WriteFile As StreamWriter = Nothing
 
 
-        If System.IO.File.Exists("\" & AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & "*.txt") Then
-            System.IO.File.Delete("\" & AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & "*.txt")
+        If System.IO.File.Exists("\" & AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & ".txt") Then
+            System.IO.File.Delete("\" & AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & ".txt")
         End If
 
-        objFiles = Directory.GetFiles("\" & AppPath & "\Alrivan\LorvaLia.NET", strTabla & "_*.txt")
+        objFiles = Directory.GetFiles("\" & AppPath & "\Alrivan\LorvaLia.NET", strTabla & "_" & strNSerie & "_*.txt")
         If objFiles.Length > 0 Then
             WriteFile = New StreamWriter("\" & AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & ".txt", False)
             For Each FileName In objFiles
@@ -319,24 +319,24 @@ Public Class frmMenu_Opciones
         Select Case ModoOperacion
             Case clsLorvaLia.TipoOpcion.Entrada
                 ' Both prompts default to No, so an accidental Enter does not delete anything.
-                If MsgBox("¿Desea borrar las entradas almacenadas?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+                If MsgBox("¿Desea borrar las entradas almacenadas?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
             Case clsLorvaLia.TipoOpcion.Inventario
-                If MsgBox("¿Desea borrar el inventario almacenado?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+                If MsgBox("¿Desea borrar el inventario almacenado?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
             Case clsLorvaLia.TipoOpcion.PedProvedor, clsLorvaLia.TipoOpcion.PedAlmacen
-                If MsgBox("¿Desea borrar los pedidos almacenados?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+                If MsgBox("¿Desea borrar los pedidos almacenados?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
             Case clsLorvaLia.TipoOpcion.Etiqueta
-                If MsgBox("¿Desea borrar las etiquetas almacenadas?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+                If MsgBox("¿Desea borrar las etiquetas almacenadas?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
             Case clsLorvaLia.TipoOpcion.Traspaso
-                If MsgBox("¿Desea borrar los traspasos almacenados?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+                If MsgBox("¿Desea borrar los traspasos almacenados?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
             Case clsLorvaLia.TipoOpcion.CheckPedProvedor
-                If MsgBox("¿Desea borrar los pedidos almacenados?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+                If MsgBox("¿Desea borrar los pedidos almacenados?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
             Case clsLorvaLia.TipoOpcion.Sondeos
-                If MsgBox("¿Desea borrar los sondeos almacenados?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+                If MsgBox("¿Desea borrar los sondeos almacenados?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
             Case clsLorvaLia.TipoOpcion.Facturacion
-                If MsgBox("¿Desea borrar las facturas almacenadas?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+                If MsgBox("¿Desea borrar las facturas almacenadas?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
         End Select
 
-        If MsgBox("¿Esta seguro?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Return
+        If MsgBox("¿Esta seguro?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then CloseDatabase() : Return
 
         'Seleccionar SQL
         Select Case ModoOperacion
