@@ -66,13 +66,13 @@ Public Class frmMenu_Opciones
             SQLCommando = New SQLite.SQLiteCommand("SELECT e.*, a.ControlUbicacion FROM Empresas e LEFT JOIN Almacenes a ON a.Codigo = e.Almacen_Inventario", conAlrivanM)
             SQLReader = SQLCommando.ExecuteReader()
             If SQLReader.Read() Then
-                If CType(SQLReader.Item("Almacen_Inventario"), Integer) > 0 Then ControlUbicaciones = CType(SQLReader.Item("ControlUbicacion"), Boolean)
+                If CType(SQLReader.Item("Almacen_Inventario"), Integer) > 0 AndAlso Not IsDBNull(SQLReader.Item("ControlUbicacion")) Then ControlUbicaciones = CType(SQLReader.Item("ControlUbicacion"), Boolean)
             End If
         Catch ex As SQLite.SQLiteException
         Finally
-            If Not SQLReader.IsClosed Then SQLReader.Close()
+            If Not SQLReader Is Nothing AndAlso Not SQLReader.IsClosed Then SQLReader.Close()
             SQLCommando.Dispose()
-            SQLReader.Dispose()
+            If Not SQLReader Is Nothing Then SQLReader.Dispose()
         End Try
         CloseDatabase()
 
@@ -559,7 +559,7 @@ Public Class frmMenu_Opciones
                 SQLCommando.ExecuteNonQuery()
             End If
 
-            ' Files_<table>.txt is rebuilt from every pending <table>_*.txt in the folder,
+            ' Files_<table>.txt is rebuilt from every pending <table>_<serial>_*.txt in the folder,
             ' including older exports not yet taken.
             RegistrarDescargas(strTabla, strNSerie)
             If blnActivoWifi Then
@@ -602,9 +602,13 @@ Public Class frmMenu_Opciones
             lblEstado2.Text = Nothing
             lblEstado2.Refresh()
         Finally
-            If Not SQLReader.IsClosed Then SQLReader.Close()
-            SQLReader.Dispose()
-            SQLCommando.Dispose()
+            If Not srtFichero Is Nothing Then srtFichero.Close()
+            If Not strFichero Is Nothing Then strFichero.Close()
+            If Not SQLReaderM Is Nothing AndAlso Not SQLReaderM.IsClosed Then SQLReaderM.Close()
+            If Not SQLCommandoM Is Nothing Then SQLCommandoM.Dispose()
+            If Not SQLReader Is Nothing AndAlso Not SQLReader.IsClosed Then SQLReader.Close()
+            If Not SQLReader Is Nothing Then SQLReader.Dispose()
+            If Not SQLCommando Is Nothing Then SQLCommando.Dispose()
             ' The notification sound plays after success and after a caught SQLite error alike.
             SonidoNotifica()
         End Try
@@ -622,11 +626,11 @@ Public Class frmMenu_Opciones
         Dim srtFichero As System.IO.StreamWriter = Nothing
         Dim strNombreArch As String
 
-        If System.IO.File.Exists("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & "*.txt") Then
-            System.IO.File.Delete("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & "*.txt")
+        If System.IO.File.Exists("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & ".txt") Then
+            System.IO.File.Delete("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & ".txt")
         End If
 
-        strNombresArchivosDescargados = IO.Directory.GetFiles("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET", strTabla & "_*.txt")
+        strNombresArchivosDescargados = IO.Directory.GetFiles("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET", strTabla & "_" & strNSerie & "_*.txt")
         'S'hay archivos
         If strNombresArchivosDescargados.Length > 0 Then
             srtFichero = New System.IO.StreamWriter("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\Files_" & strTabla & ".txt", False)
@@ -648,7 +652,6 @@ Public Class frmMenu_Opciones
 
         strNSerie = clsDat.DevNSerie
         clsDat = Nothing
-        OpenDatabase()
 
         lblEstado1.Text = Nothing
         Select Case Me.ModoOperacion
@@ -691,6 +694,7 @@ Public Class frmMenu_Opciones
         End Select
 
         If MsgBox("¿Esta seguro?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "¡ Atención !") = MsgBoxResult.No Then Exit Sub
+        OpenDatabase()
 
         ' Each WHERE matches the one cmdDescargar uses for the same mode, limited to this
         ' terminal. Sondeos and SondeosPlantillas both clear all of this terminal's Cap_Sondeos
@@ -774,7 +778,7 @@ Public Class frmMenu_Opciones
     End Sub
 
     ''' <summary>
-    ''' Runs every 1000 ms once a download has started it. While any &lt;table&gt;*.txt remains in
+    ''' Runs every 1000 ms once a download has started it. While any &lt;table&gt;_&lt;serial&gt;_*.txt remains in
     ''' the folder the status labels blink; once none remain it shows the final message and stops
     ''' itself.
     ''' </summary>
@@ -783,7 +787,8 @@ Public Class frmMenu_Opciones
 
         ' Files_<table>.txt and Tbl_Empresas.txt do not start with the table name, so they never
         ' keep the blinking going.
-        strArchivosDescargados = IO.Directory.GetFiles("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\", strTabla & "*.txt")
+        Dim objLocal As New clsVelrara
+        strArchivosDescargados = IO.Directory.GetFiles("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\", strTabla & "_" & objLocal.DevNSerie() & "_*.txt")
         If strArchivosDescargados.Length = 0 Then
             If System.IO.File.Exists("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\wifi.txt") Then
                 lblEstado1.Text = "Descarga Trasmitida"
@@ -807,24 +812,24 @@ Public Class frmMenu_Opciones
     End Sub
 
     ''' <summary>
-    ''' Sends every pending &lt;table&gt;_*.txt, deleting each local file just after its upload,
+    ''' Sends every pending &lt;table&gt;_&lt;serial&gt;_*.txt, deleting each local file just after its upload,
     ''' then sends the list under a unique name. Any exception shows an error and leaves the unsent
     ''' files for the next download.
     ''' </summary>
     Private Sub UploadFile(ByVal localFileName As String, ByVal strNSerie As String)
         Dim strIpServer As String
         Dim strPuertoServer As Integer
-        Dim srFichero As System.IO.StreamReader
+        Dim srFichero As System.IO.StreamReader = Nothing
         Dim FicheroSubida As String
-
-        srFichero = New System.IO.StreamReader("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\wifi.txt")
-        strIpServer = srFichero.ReadLine()
-        strPuertoServer = CInt(srFichero.ReadLine())
-        srFichero.Close()
-        srFichero = Nothing
 
         Dim ftp As New EnterpriseDT.Net.Ftp.ExFTPConnection
         Try
+            srFichero = New System.IO.StreamReader("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\wifi.txt")
+            strIpServer = srFichero.ReadLine()
+            strPuertoServer = CInt(srFichero.ReadLine())
+            srFichero.Close()
+            srFichero = Nothing
+
             ' All FTP traffic is logged to ftp.log beside the exports.
             EnterpriseDT.Net.Ftp.FTPConnection.LogLevel = EnterpriseDT.Util.Debug.LogLevel.All
             EnterpriseDT.Net.Ftp.FTPConnection.LogFile = "\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\ftp.log"
@@ -840,7 +845,7 @@ Public Class frmMenu_Opciones
                 Dim strNombreArch As String
 
                 'S'hay archivos antiguos les hacemos la suba al servidor.
-                strNombresArchivosDescargados = IO.Directory.GetFiles("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET", strTabla & "_*.txt")
+                strNombresArchivosDescargados = IO.Directory.GetFiles("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET", strTabla & "_" & strNSerie & "_*.txt")
                 'S'hay archivos
                 If strNombresArchivosDescargados.Length > 0 Then
                     For Each strNombreArch In strNombresArchivosDescargados
@@ -871,6 +876,7 @@ Public Class frmMenu_Opciones
             lblEstado2.Visible = True
             lblEstado2.Refresh()
         Finally
+            If Not srFichero Is Nothing Then srFichero.Close()
             If ftp.IsConnected Then ftp.Close()
         End Try
         ftp.Dispose()
