@@ -115,11 +115,13 @@ Partial Public Class frmMenu_Otros
             Case Else
                 ' A ProgressBar throws for a value outside Minimum..Maximum, 0 to 100 by default,
                 ' so only an nTmp in that range reaches here.
-                Me.pgbBateria.Value = RegistrarBateria.Dev_Nivel
+                Me.pgbBateria.Value = nTmp
                 Me.lblBateria.Text = "Nivel de Batería: " & Me.pgbBateria.Value & " %"
 
                 If Me.pgbBateria.Value < 20 Then
                     Me.lblBateria.ForeColor = Color.Red
+                Else
+                    Me.lblBateria.ForeColor = SystemColors.ControlText
                 End If
 
         End Select
