@@ -1,8 +1,10 @@
 Imports System.IO
 Public Class frmMenu_Otros
+    Private m_cColorBateria As Color
 
     Private Sub frmMenu_Otros_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The level is read once here because the first tick only comes after 5000 ms.
+        m_cColorBateria = lblBateria.ForeColor
         NivelBateria()
         tmrBateria.Enabled = True
         lblI.Text = "---"
@@ -59,6 +61,8 @@ Public Class frmMenu_Otros
                 lblBateria.Text = "Nivel de Batería: " & pgbBateria.Value & " %"
                 If pgbBateria.Value < 20 Then
                     lblBateria.ForeColor = Color.Red
+                Else
+                    lblBateria.ForeColor = m_cColorBateria
                 End If
         End Select
         b = Nothing
