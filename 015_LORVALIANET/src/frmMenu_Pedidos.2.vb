@@ -15,7 +15,7 @@ Partial Public Class frmMenu_Pedidos
     ''' number keys match the button labels.
     ''' </summary>
     Private Sub ProcesaTeclado(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, cmdSalir.KeyDown, _
-                                                                                                              cmdProveedor.KeyDown, cmdAlmacen.KeyDown, txtCaption.KeyDown
+                                                                                                              cmdProveedor.KeyDown, cmdAlmacen.KeyDown, cmdCheckPProv.KeyDown, txtCaption.KeyDown
         Select Case e.KeyCode
 
             Case System.Windows.Forms.Keys.D1
