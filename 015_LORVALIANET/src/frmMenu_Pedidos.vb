@@ -23,7 +23,7 @@ Public Class frmMenu_Pedidos
     ''' <summary>
     ''' Keys follow the captions: 1 to 3 open an option, 0 or Escape closes the menu.
     ''' </summary>
-    Private Sub ProcesaTeclado(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, cmdSalir.KeyDown, cmdProveedor.KeyDown, cmdAlmacen.KeyDown, txtCaption.KeyDown
+    Private Sub ProcesaTeclado(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, cmdSalir.KeyDown, cmdProveedor.KeyDown, cmdAlmacen.KeyDown, cmdCheckPProv.KeyDown, txtCaption.KeyDown
         Select Case e.KeyCode
             Case Keys.D1
                 cmdProveedor_Click(sender, e)
