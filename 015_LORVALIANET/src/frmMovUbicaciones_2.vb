@@ -614,10 +614,6 @@ Public Class frmMovUbicaciones_2
         End If
     End Sub
 
-    Private Sub txtUbiDestino_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtUbiDestino.KeyPress
-        MsgBox(e.KeyChar)
-    End Sub
-
     Private Sub txtUbiDestino_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtUbiDestino.LostFocus
         Laser.ScannerEnabled = False
         If txtUbiDestino.UltimoControl = True Then
@@ -637,6 +633,7 @@ Public Class frmMovUbicaciones_2
         Try
             msg = sender.BarcodeDataAsText
         Catch ex As Exception
+            mblnFlag = False
             Exit Sub
         End Try
 
@@ -661,6 +658,8 @@ Public Class frmMovUbicaciones_2
                 End Select
             End If
         Catch ex As Exception
+            SonidoLecturaError()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
         End Try
 
         mblnFlag = False
@@ -736,11 +735,13 @@ Public Class frmMovUbicaciones_2
                 ' Total units stored for the movement is boxes times units per box plus loose
                 ' units, e.g. 3 boxes × 12 + 5 = 41. Blank fields count as 0, so with units per
                 ' box unset only the loose units count.
-                decCantidad = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(txtUnidades.Text)
+                If IsNumeric(txtBultos.Text) And IsNumeric(lblUxC.Text) And IsNumeric(txtUnidades.Text) Then
+                    decCantidad = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(txtUnidades.Text)
+                End If
 
                 ' Only a positive total is recorded. The screen is still cleared below whatever
                 ' the outcome, so a zero or negative entry is dropped without a message.
-                If decCantidad > 0 Then
+                If decCantidad > 0 And Not bolUbiDstNoValida Then
                     If IsNumeric(txtUnidades.Text) And txtArtCodigo.Text <> Nothing And txtUbiOrigen.Text <> Nothing And txtUbiDestino.Text <> Nothing Then
 
                         Try
