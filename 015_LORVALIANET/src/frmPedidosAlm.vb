@@ -174,7 +174,7 @@ Public Class frmPedidosAlm
                 'Cálculo del acumulado introducido
                 If txtBultos.Text.Trim = "" Then txtBultos.Text = "0"
                 If lblUxC.Text.Trim = "" Then lblUxC.Text = "0"
-                If txtUnidades.Text.Trim = "" Then txtUnidades.Text = "0"
+                If txtUnidades.Text.Trim = "" Or txtUnidades.Text.Trim = "." Then txtUnidades.Text = "0"
                 ' The Unidades column holds the total quantity, boxes included. For example, 3
                 ' boxes with UxC 12 plus 5 units gives 41. lblUxC is parsed here, so it must keep
                 ' the plain number written by CompArticulo.
@@ -295,8 +295,10 @@ Public Class frmPedidosAlm
                     MsgBox((ex.Message), MsgBoxStyle.Critical, "LorvaLia.NET")
                     txtAlmacen.Focus()
                 Finally
-                    sqlDR.Close()
-                    sqlDR.Dispose()
+                    If sqlDR IsNot Nothing Then
+                        sqlDR.Close()
+                        sqlDR.Dispose()
+                    End If
                     sqlCmd.Dispose()
                 End Try
             Case Else
