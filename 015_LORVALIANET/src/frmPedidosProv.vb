@@ -116,6 +116,7 @@ Public Class frmPedidosProv
 
             Else
                 txtUnidades.Enabled = True
+                lblUxC.Text = Nothing
                 lblArtNombre.Text = "EL ARTÍCULO NO EXISTE"
                 lblArtNombre.ForeColor = Color.Red
                 SonidoLecturaError()
@@ -200,7 +201,7 @@ Public Class frmPedidosProv
 
             Case Chr(Keys.Enter)
                 e.Handled = True
-                ' Blank fields are set to "0" so the CDec calls below do not fail on empty text.
+                ' Blank fields are set to "0" so the conversions below do not fail on empty text.
                 If txtBultos.Text.Trim = "" Then txtBultos.Text = "0"
                 If lblUxC.Text.Trim = "" Then lblUxC.Text = "0"
                 If txtUnidades.Text.Trim = "" Then txtUnidades.Text = "0"
@@ -208,8 +209,16 @@ Public Class frmPedidosProv
                 ' The line total is boxes times units per box plus loose units. For example, 3
                 ' boxes with UxC 12 plus 5 units gives 41. A label left blank by a rejected or
                 ' unknown article counts as zero.
+                Dim decUnidTecleadas As Decimal
+                Try
+                    decUnidTecleadas = Decimal.Parse(txtUnidades.Text, Globalization.CultureInfo.InvariantCulture)
+                Catch exNum As Exception
+                    txtUnidades.SelectAll()
+                    txtUnidades.Focus()
+                    Exit Sub
+                End Try
                 decUnidActuales = CDec(txtBultos.Text) * CDec(lblUxC.Text)
-                decUnidActuales = decUnidActuales + CDec(txtUnidades.Text)
+                decUnidActuales = decUnidActuales + decUnidTecleadas
                 ' A zero total saves nothing and just clears the line. A total of zero can also
                 ' come from amounts that cancel, such as 1 box of 12 and -12 units.
                 If decUnidActuales = 0 Then
