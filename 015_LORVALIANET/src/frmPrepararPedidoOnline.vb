@@ -117,9 +117,15 @@ Public Class frmPrepararPedidoOnline
                 lblArtNombre.Text = "EL ARTÍCULO NO EXISTE"
                 lblArtNombre.ForeColor = Color.Red
                 SonidoLecturaError()
+                txtArtCodigo.SelectAll()
+                txtArtCodigo.Focus()
+                Exit Sub
             End If
         Catch ex As SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
+        Finally
+            If reader IsNot Nothing Then reader.Dispose()
+            If com IsNot Nothing Then com.Dispose()
         End Try
 
         If clsArt.TipoBalanza > 0 And (clsArt.ImporteBal > 0 Or clsArt.PesoBal > 0) Then
