@@ -151,6 +151,7 @@ Public Class frmProvConsulta
     Private Sub cmdAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAceptar.Click
         '
         ' 
+        If DataGrid1.CurrentRowIndex < 0 Then Exit Sub
         Proveedor = DataGrid1.Item(DataGrid1.CurrentRowIndex, 0)
         DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
