@@ -92,10 +92,19 @@ Public Class frmRegularizaciones
                 Me.lblArtNombre.Text = "EL ARTÍCULO NO EXISTE"
                 Me.lblArtNombre.ForeColor = Color.Red
                 Call SonidoLecturaError()
+                Me.txtAcum.Text = Nothing
+                Me.txtUnidades.Text = Nothing
+                Me.txtArtCodigo.SelectAll()
+                Exit Sub
 
             End If
         Catch ex As SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
+            If myDR IsNot Nothing Then
+                myDR.Close()
+                myDR.Dispose()
+            End If
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
 
         ' Outside the Try, so the units box is reset and focus moves on even after a database
@@ -294,9 +303,11 @@ Public Class frmRegularizaciones
                     MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
                     Me.txtClave.Focus()
                 Finally
-                    myDR.Close()
-                    myDR.Dispose()
-                    cmd.Dispose()
+                    If myDR IsNot Nothing Then
+                        myDR.Close()
+                        myDR.Dispose()
+                    End If
+                    If cmd IsNot Nothing Then cmd.Dispose()
                 End Try
             Case Else
                 If Not IsNumeric(e.KeyChar) Then e.Handled = True
