@@ -279,6 +279,7 @@ Public Class frmSondeosPlantillas
 
     Private Sub BorrarPantalla()
         txtArtCodigo.Text = Nothing
+        strNuevaEan = String.Empty
         lblArtNombre.Text = Nothing
         txtPvp.Text = Nothing
         lblMedida.Text = Nothing
@@ -314,7 +315,7 @@ Public Class frmSondeosPlantillas
         Finally
             If Not rdr.IsClosed Then rdr.Close()
             rdr.Dispose()
-            rdr.Dispose()
+            cmdTmp.Dispose()
         End Try
     End Sub
     Private Sub txtEmpresa_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtEmpresa.KeyDown
@@ -437,7 +438,12 @@ Public Class frmSondeosPlantillas
 
                     If txtPvp.Text = Nothing Then
                         decPVP = 0
-                    Else : decPVP = CDec(txtPvp.Text)
+                    Else
+                        Try
+                            decPVP = Decimal.Parse(txtPvp.Text.Replace(",", "."), Globalization.CultureInfo.InvariantCulture)
+                        Catch ex As FormatException
+                            Exit Sub
+                        End Try
                     End If
 
                     If decPorcentPermitido > 0 And clsComunS.Calcular_DifPrecio(decPVP, decPVPArt) > decPorcentPermitido Then
@@ -495,8 +501,8 @@ Public Class frmSondeosPlantillas
                                 cmdTmp.ExecuteNonQuery()
                                 intContArticulos = intContArticulos + 1
                             End If
-                            ' This is reset only when the write completes. On a database error the
-                            ' new EAN is kept.
+                            ' This is reset when the write completes. BorrarPantalla below also
+                            ' clears it on a database error.
                             strNuevaEan = String.Empty
                         Catch ex As SQLite.SQLiteException
                             MsgBox(StrSQL)
@@ -562,8 +568,11 @@ Public Class frmSondeosPlantillas
         Catch ex As SQLite.SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Cargar_Empresa")
         Finally
-            If Not rdr.IsClosed Then rdr.Close()
-            rdr.Dispose() : cmdTmp.Dispose()
+            If rdr IsNot Nothing Then
+                If Not rdr.IsClosed Then rdr.Close()
+                rdr.Dispose()
+            End If
+            cmdTmp.Dispose()
         End Try
     End Function
 
@@ -614,6 +623,7 @@ Public Class frmSondeosPlantillas
     End Function
 
     Private Sub actualizarIndice(ByVal pos As Integer)
+        strNuevaEan = String.Empty
 
         ' Out-of-range positions are ignored and leave the screen unchanged. Example: position 14
         ' of 35 shows "15/35".
@@ -669,6 +679,10 @@ Public Class frmSondeosPlantillas
         Dim SQLStr As String
         Dim cmdTmp As SQLite.SQLiteCommand = Nothing
         Dim rdr As SQLite.SQLiteDataReader = Nothing
+        If articuloActual Is Nothing Then
+            txtPvp.Text = String.Empty
+            Exit Sub
+        End If
         Try
             ' This returns the saved price for the article, company and template. It also filters
             ' by template, which the update in txtPvp_KeyPress does not.
@@ -691,6 +705,7 @@ Public Class frmSondeosPlantillas
         Finally
             If Not rdr.IsClosed Then rdr.Close()
             rdr.Dispose()
+            cmdTmp.Dispose()
         End Try
     End Sub
     Private Function obtenerTotalNO() As Integer
@@ -717,6 +732,7 @@ Public Class frmSondeosPlantillas
         Finally
             If Not rdr.IsClosed Then rdr.Close()
             rdr.Dispose()
+            cmdTmp.Dispose()
         End Try
         obtenerTotalNO = total
     End Function
