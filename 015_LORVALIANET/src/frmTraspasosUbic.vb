@@ -90,9 +90,14 @@ Public Class frmTraspasosUbic
                     txtBultos.Enabled = False
                 End If
 
-                cComando = "SELECT Bultos, Unidades FROM Cap_Traspasos WHERE Cod_Almacen =" & Val(txtAlmacen.Text) & " AND Cod_Articulo = @Cod_Articulo"
+                cComando = "SELECT Bultos, Unidades FROM Cap_Traspasos WHERE Cod_Almacen =" & Val(txtAlmacen.Text) & " AND Cod_Articulo = @Cod_Articulo AND Ubic1 = @Ubic1 AND Ubic2 = @Ubic2 AND Ubic3 = @Ubic3 AND Ubic4 = @Ubic4 AND Ubic5 = @Ubic5"
                 sqlCmd = New SQLiteCommand(cComando, conAlrivan)
                 sqlCmd.Parameters.AddWithValue("@Cod_Articulo", txtArtCodigo.Text.Trim)
+                sqlCmd.Parameters.AddWithValue("@Ubic1", txtUbicacion.Componente(0).Trim)
+                sqlCmd.Parameters.AddWithValue("@Ubic2", txtUbicacion.Componente(1).Trim)
+                sqlCmd.Parameters.AddWithValue("@Ubic3", txtUbicacion.Componente(2).Trim)
+                sqlCmd.Parameters.AddWithValue("@Ubic4", txtUbicacion.Componente(3).Trim)
+                sqlCmd.Parameters.AddWithValue("@Ubic5", txtUbicacion.Componente(4).Trim)
                 dr = sqlCmd.ExecuteReader
 
                 If dr.Read() Then
@@ -311,6 +316,7 @@ Public Class frmTraspasosUbic
 
     Private Sub txtAlmacen_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtAlmacen.TextChanged
         bolAlmExiste = False
+        strCodPedidoAlmacen = String.Empty
     End Sub
 
     Private Sub txtArtCodigo_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtArtCodigo.GotFocus
@@ -425,7 +431,7 @@ Public Class frmTraspasosUbic
 
                 ' Total units is boxes times units per box plus loose units, e.g. 3 boxes at UxC
                 ' 12 plus 5 units gives 41.
-                decTotalUnidades = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(txtUnidades.Text)
+                decTotalUnidades = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(Replace(txtUnidades.Text, ".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
 
                 ' A zero total writes nothing; the article is cleared and the warehouse stays
                 ' locked.
@@ -597,6 +603,7 @@ Public Class frmTraspasosUbic
                         strCodPedidoAlmacen = label_data.Trim
                         If ValidarCodigoPedido() Then
                             txtAlmacen.Text = DevCodigoAlmacen(label_data.Trim)
+                            strCodPedidoAlmacen = label_data.Trim
                             ' A simulated Enter reuses the key handler, so the warehouse loads
                             ' exactly as if it had been typed.
                             Dim k As New KeyPressEventArgs(ChrW(Keys.Enter))
@@ -740,10 +747,10 @@ Public Class frmTraspasosUbic
         ' dot-separated parts as there are enabled components.
         arDatos = Split(strData, ".")
         If txtUbicacion.txtCompo_0.Enabled Then txtUbicacion.txtCompo_0.Text = arDatos(0)
-        If txtUbicacion.txtCompo_1.Enabled Then txtUbicacion.txtCompo_1.Text = arDatos(1)
-        If txtUbicacion.txtCompo_2.Enabled Then txtUbicacion.txtCompo_2.Text = arDatos(2)
-        If txtUbicacion.txtCompo_3.Enabled Then txtUbicacion.txtCompo_3.Text = arDatos(3)
-        If txtUbicacion.txtCompo_4.Enabled Then txtUbicacion.txtCompo_4.Text = arDatos(4)
+        If txtUbicacion.txtCompo_1.Enabled Then txtUbicacion.txtCompo_1.Text = If(arDatos.Length > 1, arDatos(1), String.Empty)
+        If txtUbicacion.txtCompo_2.Enabled Then txtUbicacion.txtCompo_2.Text = If(arDatos.Length > 2, arDatos(2), String.Empty)
+        If txtUbicacion.txtCompo_3.Enabled Then txtUbicacion.txtCompo_3.Text = If(arDatos.Length > 3, arDatos(3), String.Empty)
+        If txtUbicacion.txtCompo_4.Enabled Then txtUbicacion.txtCompo_4.Text = If(arDatos.Length > 4, arDatos(4), String.Empty)
 
         If ValidarUbic() Then
             txtArtCodigo.Focus()
@@ -788,9 +795,11 @@ Public Class frmTraspasosUbic
             MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
             txtAlmacen.Focus()
         Finally
-            dr.Close()
-            dr.Dispose()
-            sqlCmd.Dispose()
+            If dr IsNot Nothing Then
+                dr.Close()
+                dr.Dispose()
+            End If
+            If sqlCmd IsNot Nothing Then sqlCmd.Dispose()
         End Try
 
     End Sub
