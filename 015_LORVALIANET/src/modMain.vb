@@ -31,6 +31,7 @@ Module modMain
 
         'Open the mutex with given name
         mutexHandle = CreateMutex(IntPtr.Zero, True, appName)
+        modMain.mutexHandle = mutexHandle
         Dim swLogFichero As StreamWriter
         'If function deosn't return error ALREADY_EXISTS
         'that means it is a premiere and no other instance
@@ -62,6 +63,7 @@ Module modMain
                     MsgBox("No se ha podido localizar el App.Path", MsgBoxStyle.Critical, "¡ Atención !")
                     ReleaseMutex(mutexHandle)
                     Application.Exit()
+                    Exit Sub
                     Exit Sub
                 End If
                 ' Keeps the folder that holds Alrivan\LorvaLia.NET, and every later path puts "\"
@@ -292,7 +294,8 @@ Module modMain
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "clsUMedida::Cargar")
         Finally
-            drUnidad_Medida.Close() : drUnidad_Medida.Dispose() : cmdUnidad_Medida.Dispose()
+            If Not (drUnidad_Medida Is Nothing) Then drUnidad_Medida.Close() : drUnidad_Medida.Dispose()
+            If Not (cmdUnidad_Medida Is Nothing) Then cmdUnidad_Medida.Dispose()
         End Try
     End Sub
 
@@ -304,6 +307,7 @@ Module modMain
     Public Sub CheckTime()
         If File.Exists("\" & AppPath & "\Alrivan\LorvaLia.NET\time.txt") Then
             With New StreamReader("\" & AppPath & "\Alrivan\LorvaLia.NET\time.txt")
+              Try
                 Dim time As SYSTEMTIME
                 time.year = CShort(.ReadLine)
                 time.month = CShort(.ReadLine)
@@ -315,7 +319,9 @@ Module modMain
                 time.second = CShort(.ReadLine)
                 time.milliseconds = 0
                 SetLocalTime(time)
+              Finally
                 .Close()
+              End Try
             End With
             File.Delete("\" & AppPath & "\Alrivan\LorvaLia.NET\time.txt")
         End If
@@ -392,8 +398,11 @@ Module modMain
         Catch ex As System.Data.SQLite.SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "DevParametros")
         Finally
-            If Not drParametros.IsClosed Then drParametros.Close()
-            drParametros.Dispose() : cmdParametros.Dispose()
+            If Not (drParametros Is Nothing) Then
+                If Not drParametros.IsClosed Then drParametros.Close()
+                drParametros.Dispose()
+            End If
+            If Not (cmdParametros Is Nothing) Then cmdParametros.Dispose()
         End Try
         DevParametros = strValor
     End Function
