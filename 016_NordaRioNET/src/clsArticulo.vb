@@ -28,9 +28,9 @@ Public Class clsArticulo
         Catch ex As SQLiteException
             MessageBox.Show("clsArticulo::Cargar" & vbCr & ex.Message, "NordaRio.NET", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
         Finally
-            mLector.Close()
-            mLector.Dispose()
-            mComando.Dispose()
+            If mLector IsNot Nothing Then mLector.Close()
+            If mLector IsNot Nothing Then mLector.Dispose()
+            If mComando IsNot Nothing Then mComando.Dispose()
         End Try
     End Function
     Public Function Cargar(ByVal ean As String) As Boolean
@@ -69,9 +69,9 @@ Public Class clsArticulo
             Catch ex As SQLiteException
                 MessageBox.Show("clsArticulo::Cargar" & vbCr & ex.Message, "NordaRio.NET", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
             Finally
-                If mLector.IsClosed = False Then mLector.Close()
-                mLector.Dispose()
-                mComando.Dispose()
+                If mLector IsNot Nothing AndAlso mLector.IsClosed = False Then mLector.Close()
+                If mLector IsNot Nothing Then mLector.Dispose()
+                If mComando IsNot Nothing Then mComando.Dispose()
             End Try
         Else
             Me.Codigo = Val(ean)
