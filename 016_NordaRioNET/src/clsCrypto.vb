@@ -51,6 +51,7 @@ Public Class clsCrypto
         For i = 1 To LenPass
             KeysP(i) = Asc(Mid(Password, i, 1))
         Next i
+        str = UnEncrypt2(str)
         LenStr = Len(str)
         ReDim temp2(LenStr)
         For i = 1 To LenStr
@@ -64,12 +65,12 @@ Public Class clsCrypto
                 KeyP = KeyP + 1
             End If
             TempV = temp2(i) - KeysP(KeyP)
-            If TempV < 0 Then
+            If TempV <= 0 Then
                 TempV = TempV + 255
             End If
             temp = temp & Chr(TempV)
         Next i
-        Return UnEncrypt2(temp)
+        Return temp
     End Function
 #End Region
 #Region "Funciones privadas"

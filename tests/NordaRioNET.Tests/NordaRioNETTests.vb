@@ -63,5 +63,6 @@ Public Class NordaRioNETTests
         Assert.Equal(encrypted, crypto.EncryptStr("StandIn.2026", "clave"))
         Assert.Equal("StandIn.2026", crypto.UnEncryptStr(encrypted, "clave"))
         Assert.Equal("Año señal, café", crypto.UnEncryptStr(crypto.EncryptStr("Año señal, café", "clave"), "clave"))
+        Assert.Equal("ÿ", crypto.UnEncryptStr(crypto.EncryptStr("ÿ", "clave"), "clave"))
     End Sub
 End Class
