@@ -192,6 +192,7 @@ Public Class frmTraspasos
 
     Private Sub txtAlmacen_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtAlmacen.TextChanged
         bolAlmExiste = False
+        strCodPedidoAlmacen = String.Empty
     End Sub
 
     Private Sub txtArtCodigo_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtArtCodigo.GotFocus
@@ -271,7 +272,7 @@ Public Class frmTraspasos
                 If strCodPedidoAlmacen <> "" Then intPedido = DevCodigoPedido(strCodPedidoAlmacen)
 
                 ' Boxes times units per box plus loose units.
-                decTotalUnidades = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(txtUnidades.Text)
+                decTotalUnidades = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(Val(txtUnidades.Text))
                 If decTotalUnidades = 0 Then
                     BorrarPantalla()
                     txtAlmacen.Enabled = False
@@ -380,6 +381,7 @@ Public Class frmTraspasos
                         strCodPedidoAlmacen = label_data.Trim
                         If ValidarCodigoPedido() Then
                             txtAlmacen.Text = DevCodigoAlmacen(label_data.Trim)
+                            strCodPedidoAlmacen = label_data.Trim
                             txtAlmacen_KeyPress(sender, New KeyPressEventArgs(ChrW(Keys.Enter)))
                         End If
                     Else
