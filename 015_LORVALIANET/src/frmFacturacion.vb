@@ -219,7 +219,7 @@ Public Class frmFacturacion
                         If bolErrorCodPedido = False Then
                             ' Unidades is stored as the total of units, boxed ones included. For
                             ' example, 3 boxes with UxC 12 plus 5 loose units gives 41.
-                            dblTotalUnidades = (CDec(txtBultos.Text) * CDec(lblUxC.Text)) + CDec(txtUnidades.Text)
+                            dblTotalUnidades = (CDec(txtBultos.Text) * CDec(lblUxC.Text)) + CDec(Val(txtUnidades.Text))
                             ' A culture that writes decimals with a comma would break the SQL
                             ' literal, hence the Replace. Bultos needs no Replace because
                             ' txtBultos rejects "." and holds whole numbers only.

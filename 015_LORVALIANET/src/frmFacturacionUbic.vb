@@ -518,7 +518,7 @@ Public Class frmFacturacionUbic
                         ' Units stored in the Unidades column, counting whole boxes: boxes × units
                         ' per box + loose units. Example: 3 boxes, 12 per box and 5 loose give 3 ×
                         ' 12 + 5 = 41. The box count is also stored on its own in Bultos.
-                        decTotal = CDec(Me.txtBultos.Text) * CDec(Me.lblUxC.Text) + CDec(Me.txtUnidades.Text)
+                        decTotal = CDec(Me.txtBultos.Text) * CDec(Me.lblUxC.Text) + CDec(Val(Me.txtUnidades.Text))
 
                         strComando = "INSERT INTO Cap_Facturacion" _
                         & " (Terminal, Cod_Cliente, Cod_Articulo, Bultos, Unidades, Cod_Pedido," _

@@ -238,7 +238,7 @@ Public Class frmInventarioUbic
                 ' Every count is stored in Unidades as its total in units, with the boxes also
                 ' kept apart in Bultos. For example, 3 boxes with 12 units per box plus 5 loose
                 ' units gives 3 * 12 + 5 = 41.
-                dblCantidad = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(txtUnidades.Text)
+                dblCantidad = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(Val(txtUnidades.Text))
                 ' A total of zero saves nothing. It beeps, clears the units and leaves the focus
                 ' where it is.
                 If dblCantidad = 0 Then

@@ -736,7 +736,7 @@ Public Class frmMovUbicaciones_2
                 ' units, e.g. 3 boxes × 12 + 5 = 41. Blank fields count as 0, so with units per
                 ' box unset only the loose units count.
                 If IsNumeric(txtBultos.Text) And IsNumeric(lblUxC.Text) And IsNumeric(txtUnidades.Text) Then
-                    decCantidad = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(txtUnidades.Text)
+                    decCantidad = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(Val(txtUnidades.Text))
                 End If
 
                 ' Only a positive total is recorded. The screen is still cleared below whatever

@@ -178,7 +178,7 @@ Public Class frmPedidosAlm
                 ' The Unidades column holds the total quantity, boxes included. For example, 3
                 ' boxes with UxC 12 plus 5 units gives 41. lblUxC is parsed here, so it must keep
                 ' the plain number written by CompArticulo.
-                decCantidad = CDec(CDec(txtBultos.Text) * CDec(lblUxC.Text)) + CDec(txtUnidades.Text)
+                decCantidad = CDec(CDec(txtBultos.Text) * CDec(lblUxC.Text)) + CDec(Val(txtUnidades.Text))
 
                 ' A zero total writes nothing and just clears the screen. A negative total, set
                 ' through the Tab sign toggle, reduces the stored line.
