@@ -69,10 +69,10 @@ Public Class ArticulosSondeo
                 MsgBox(exSQL.Message, MsgBoxStyle.Critical, "Plantilla Sondeo_Obtener Articulos")
 
             Finally
-                If Not lector.IsClosed() Then
+                If lector IsNot Nothing AndAlso Not lector.IsClosed() Then
                     lector.Close()
                 End If
-                lector.Dispose()
+                If lector IsNot Nothing Then lector.Dispose()
 
             End Try
 

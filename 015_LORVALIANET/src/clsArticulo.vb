@@ -295,10 +295,10 @@ Public Class clsArticulo
                     MsgBox(exSQL.Message, MsgBoxStyle.Critical, "clsArticulo::Cargar")
 
                 Finally
-                    If Not lector.IsClosed() Then
+                    If lector IsNot Nothing AndAlso Not lector.IsClosed() Then
                         lector.Close()
                     End If
-                    lector.Dispose()
+                    If lector IsNot Nothing Then lector.Dispose()
                     cmd.Dispose()
 
                 End Try
@@ -448,10 +448,10 @@ Public Class clsArticulo
                         MsgBox(exSQL.Message, MsgBoxStyle.Critical, "clsArticulo::Cargar")
 
                     Finally
-                        If Not lector.IsClosed() Then
+                        If lector IsNot Nothing AndAlso Not lector.IsClosed() Then
                             lector.Close()
                         End If
-                        lector.Dispose()
+                        If lector IsNot Nothing Then lector.Dispose()
                         cmd.Dispose()
 
                     End Try
@@ -591,7 +591,7 @@ Public Class clsArticulo
 
 
             Finally
-                lector.Dispose()
+                If lector IsNot Nothing Then lector.Dispose()
                 cmd.Dispose()
 
             End Try

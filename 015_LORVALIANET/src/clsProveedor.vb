@@ -47,7 +47,7 @@ Public Class clsProveedor
 				rstData.Close()
 				rstData.Dispose()
 			End If
-			rst.Dispose()
+			If rst IsNot Nothing Then rst.Dispose()
 		End Try
 
 	End Function

@@ -700,9 +700,9 @@ Public Class frmInventarioUbic
             Exit Sub
         Finally
             If dtmReader.IsClosed = False Then
-                dtmReader.Close()
+                If dtmReader IsNot Nothing Then dtmReader.Close()
             End If
-            dtmReader.Dispose()
+            If dtmReader IsNot Nothing Then dtmReader.Dispose()
             dtmCommand.Dispose()
             dtmCommand = Nothing
         End Try

@@ -176,9 +176,9 @@ Public Class frmMenu_Opciones
             End If
         Catch ex As SQLite.SQLiteException
         Finally
-            If Not SQLReader.IsClosed Then SQLReader.Close()
+            If SQLReader IsNot Nothing AndAlso Not SQLReader.IsClosed Then SQLReader.Close()
             SQLCommando.Dispose()
-            SQLReader.Dispose()
+            If SQLReader IsNot Nothing Then SQLReader.Dispose()
         End Try
         CloseDatabase()
 
@@ -902,8 +902,8 @@ Public Class frmMenu_Opciones
         Catch ex As SQLite.SQLiteException
             MsgBox(ex.Message, vbCritical, "DevNombrePlantilla")
         Finally
-            If Not SQLReader.IsClosed Then SQLReader.Close()
-            SQLReader.Dispose()
+            If SQLReader IsNot Nothing AndAlso Not SQLReader.IsClosed Then SQLReader.Close()
+            If SQLReader IsNot Nothing Then SQLReader.Dispose()
             SQLCommando.Dispose()
         End Try
         CloseDatabase()
@@ -929,8 +929,8 @@ Public Class frmMenu_Opciones
         Catch ex As SQLite.SQLiteException
             MsgBox(ex.Message, vbCritical, "DevNombreInventario")
         Finally
-            If Not SQLReader.IsClosed Then SQLReader.Close()
-            SQLReader.Dispose()
+            If SQLReader IsNot Nothing AndAlso Not SQLReader.IsClosed Then SQLReader.Close()
+            If SQLReader IsNot Nothing Then SQLReader.Dispose()
             SQLCommando.Dispose()
         End Try
         CloseDatabase()

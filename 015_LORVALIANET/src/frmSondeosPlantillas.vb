@@ -313,8 +313,8 @@ Public Class frmSondeosPlantillas
         Catch ex As SQLite.SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Cargar_TiposProm")
         Finally
-            If Not rdr.IsClosed Then rdr.Close()
-            rdr.Dispose()
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
+            If rdr IsNot Nothing Then rdr.Dispose()
             cmdTmp.Dispose()
         End Try
     End Sub
@@ -617,8 +617,9 @@ Public Class frmSondeosPlantillas
         Catch ex As SQLite.SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "DevNombrePlantilla")
         Finally
-            If Not rdr.IsClosed Then rdr.Close()
-            rdr.Dispose() : cmdTmp.Dispose()
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
+            If rdr IsNot Nothing Then rdr.Dispose()
+            cmdTmp.Dispose()
         End Try
     End Function
 
@@ -703,8 +704,8 @@ Public Class frmSondeosPlantillas
         Catch ex As SQLite.SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Plantilla Sondeo_Obtener Articulos")
         Finally
-            If Not rdr.IsClosed Then rdr.Close()
-            rdr.Dispose()
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
+            If rdr IsNot Nothing Then rdr.Dispose()
             cmdTmp.Dispose()
         End Try
     End Sub
@@ -730,8 +731,8 @@ Public Class frmSondeosPlantillas
         Catch ex As SQLite.SQLiteException
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Plantilla Sondeo_Obtener Articulos")
         Finally
-            If Not rdr.IsClosed Then rdr.Close()
-            rdr.Dispose()
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
+            If rdr IsNot Nothing Then rdr.Dispose()
             cmdTmp.Dispose()
         End Try
         obtenerTotalNO = total

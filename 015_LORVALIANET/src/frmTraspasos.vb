@@ -436,8 +436,8 @@ Public Class frmTraspasos
             MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
             txtAlmacen.Focus()
         Finally
-            dr.Close()
-            dr.Dispose()
+            If dr IsNot Nothing Then dr.Close()
+            If dr IsNot Nothing Then dr.Dispose()
             sqlCmd.Dispose()
         End Try
     End Sub
