@@ -50,7 +50,8 @@ Public Class CaptureTests
     End Sub
 
     ' The company's inventory warehouse keeps locations: a location read must give all its
-    ' parts (a short one is refused) before the article is counted there.    <Fact>
+    ' parts (a short one is refused) before the article is counted there.
+    <Fact>
     Public Sub InventarioUbic_CountsAtAScannedLocation_AfterRefusingAShortOne()
         Exec(master, "UPDATE Empresas SET Almacen_Inventario = 1")
         Dim f As frmInventarioUbic = Shown(New frmInventarioUbic)
