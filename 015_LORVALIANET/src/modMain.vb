@@ -31,7 +31,6 @@ Module modMain
 
         'Open the mutex with given name
         mutexHandle = CreateMutex(IntPtr.Zero, True, appName)
-        modMain.mutexHandle = mutexHandle
         Dim swLogFichero As StreamWriter
         'If function deosn't return error ALREADY_EXISTS
         'that means it is a premiere and no other instance
@@ -63,7 +62,6 @@ Module modMain
                     MsgBox("No se ha podido localizar el App.Path", MsgBoxStyle.Critical, "¡ Atención !")
                     ReleaseMutex(mutexHandle)
                     Application.Exit()
-                    Exit Sub
                     Exit Sub
                 End If
                 ' Keeps the folder that holds Alrivan\LorvaLia.NET, and every later path puts "\"
