@@ -31,6 +31,8 @@ Public Class frmMenu_Opciones
     ''' cmdDescargar, so Tick never runs before this is set.
     ''' </summary>
     Private strTabla As String
+    ''' <summary>The terminal's serial, set by cmdDescargar with strTabla and read by tmrBlink_Tick.</summary>
+    Private strNSerieDescarga As String
     ''' <summary>
     ''' Loaded in Load from the inventory warehouse. It chooses the ...Ubic variants of the
     ''' inventory, transfer and invoicing forms and is passed to frmEntradas_1.
@@ -411,6 +413,7 @@ Public Class frmMenu_Opciones
         Try
             objLocal = New clsVelrara
             strNSerie = objLocal.DevNSerie()
+            strNSerieDescarga = strNSerie
             objLocal = Nothing
 
             ' strTabla is kept in a field because tmrBlink_Tick and UploadFile read it after this
@@ -787,8 +790,7 @@ Public Class frmMenu_Opciones
 
         ' Files_<table>.txt and Tbl_Empresas.txt do not start with the table name, so they never
         ' keep the blinking going.
-        Dim objLocal As New clsVelrara
-        strArchivosDescargados = IO.Directory.GetFiles("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\", strTabla & "_" & objLocal.DevNSerie() & "_*.txt")
+        strArchivosDescargados = IO.Directory.GetFiles("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\", strTabla & "_" & strNSerieDescarga & "_*.txt")
         If strArchivosDescargados.Length = 0 Then
             If System.IO.File.Exists("\" & modMain.AppPath & "\Alrivan\LorvaLia.NET\wifi.txt") Then
                 lblEstado1.Text = "Descarga Trasmitida"
