@@ -321,7 +321,7 @@ Public Class frmEntradas_2
                 ' label on screen as well.
                 If txtBultos.Text.Trim = "" Or txtBultos.Text.Trim = "-" Then txtBultos.Text = "0"
                 If lblUxC.Text.Trim = "" Then lblUxC.Text = "0"
-                If txtUnidades.Text.Trim = "" Or txtUnidades.Text.Trim = "-" Then txtUnidades.Text = "0"
+                If txtUnidades.Text.Trim = "" Then txtUnidades.Text = "0"
                 ' Total units for the line are boxes times units per box plus loose units. For
                 ' example, 2 boxes × 12 + 5 gives 29, and a return of -2 boxes × 12 + 0 gives -24.
                 dblCant = CDec(txtBultos.Text) * CDec(lblUxC.Text) + CDec(Val(txtUnidades.Text))

@@ -174,7 +174,7 @@ Public Class frmPedidosAlm
                 'Cálculo del acumulado introducido
                 If txtBultos.Text.Trim = "" Then txtBultos.Text = "0"
                 If lblUxC.Text.Trim = "" Then lblUxC.Text = "0"
-                If txtUnidades.Text.Trim = "" Or txtUnidades.Text.Trim = "." Then txtUnidades.Text = "0"
+                If txtUnidades.Text.Trim = "" Then txtUnidades.Text = "0"
                 ' The Unidades column holds the total quantity, boxes included. For example, 3
                 ' boxes with UxC 12 plus 5 units gives 41. lblUxC is parsed here, so it must keep
                 ' the plain number written by CompArticulo.
