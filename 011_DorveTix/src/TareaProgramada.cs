@@ -119,9 +119,11 @@ namespace DorveTix
             JobDataMap data = context.JobDetail.JobDataMap;
             Codigo = data.GetInt(CODIGO);
 
-            // Null if the code was removed from the organizer since scheduling, which makes
-            // Execute fail on AlterEgo.
+            // Null if the code was removed from the organizer since scheduling: such a firing
+            // runs nothing.
             AlterEgo = DorveTix.GetOrganizadorTareas().GetTarea(Codigo);
+            if (AlterEgo == null)
+                return;
 
             // Delego el acceso a llamar a acceso a procesos
             // ya que, no termina la ejecución hasta que finaliza el

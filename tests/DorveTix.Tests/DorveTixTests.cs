@@ -141,6 +141,25 @@ public class DorveTixTests : IDisposable
         Assert.False(File.Exists(Path.Combine(folder, "cancelled")));
     }
 
+    // A firing for a task that the organizer no longer holds runs nothing, and the service
+    // goes on.
+    [Fact]
+    public void AFiringForATaskNoLongerHeld_RunsNothing()
+    {
+        var unhandled = new System.Collections.Generic.List<object>();
+        UnhandledExceptionEventHandler seen = (s, e) => unhandled.Add(e.ExceptionObject);
+        AppDomain.CurrentDomain.UnhandledException += seen;
+        IScheduler sched = Organizador.GetScheduler();
+        sched.ScheduleJob(JobBuilder.Create<DorveTix.TareaProgramada>().WithIdentity("job99", "AlrivanCRON").UsingJobData(DorveTix.TareaProgramada.CODIGO, 99).Build(),
+            TriggerBuilder.Create().StartNow().Build());
+        WaitFor(() => !sched.CheckExists(new JobKey("job99", "AlrivanCRON")));
+        Thread.Sleep(500);
+        AppDomain.CurrentDomain.UnhandledException -= seen;
+
+        Assert.False(sched.CheckExists(new JobKey("job99", "AlrivanCRON")));
+        Assert.Empty(unhandled);
+    }
+
     // A client hands "DorveTix" to the service's remoting object (as OnStart registers it), and
     // the organizer reloads the table.
     [Fact]
