@@ -417,6 +417,9 @@ Public Class ProcesadorExcel
             ' becomes 2.36.
             vResult = Decimal.Round(dValue, 2)
 
+        Catch ex As SqlException
+            ' A server error or timeout gives no balance: Execute shows it and saves no report.
+            Throw
         Catch ex As Exception
             vResult = 0
         End Try

@@ -80,12 +80,15 @@ Public Class ProcesadorExcelTests
         Assert.Equal("300", r("A1"))
     End Sub
 
+    ' A balance that the server fails to give is shown as its error, and no report is saved.
     <Fact>
-    Public Sub Execute_AServerErrorGivesZeroForThatCell()
-        Dim r = Fill(StandIn.NewDatabase("SinProcedimientos"), "1", Nothing, "A1", "saldo(""430"")", "A2", "ejercicio()")
+    Public Sub Execute_AServerErrorIsShownAndSavesNoReport()
+        Dialogs.Reset()
+        Dialogs.Answer()
+        Assert.ThrowsAny(Of IOException)(Function() Fill(StandIn.NewDatabase("SinProcedimientos"), "1", Nothing, "A1", "saldo(""430"")", "A2", "ejercicio()"))
 
-        Assert.Equal("0", r("A1"))
-        Assert.Equal("2026", r("A2"))
+        Assert.False(File.Exists(Path.Combine(folder, "resultado.xlsx")))
+        Assert.Contains("con_DevSaldoMesBalance", Dialogs.Seen.Single())
     End Sub
 
     <Fact>
