@@ -112,6 +112,7 @@ Public Class ProcesadorExcel
             sqlEmpresa = " Cod_Empresa=" & _empresa
         Else
             colEmpresas = _empresa.Split(";")
+            sqlEmpresa = ""
             For Each empresa In colEmpresas
                 If IsNumeric(empresa) Then
                     sqlEmpresa &= " OR Cod_Empresa=" & empresa

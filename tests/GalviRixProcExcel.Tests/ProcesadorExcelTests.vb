@@ -13,6 +13,9 @@ Public Class ProcesadorExcelTests
 
     Public Sub New()
         Directory.CreateDirectory(folder)
+        ' The processor's message boxes are answered, and their text kept.
+        Dialogs.Reset()
+        Dialogs.Answer()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -73,6 +76,17 @@ Public Class ProcesadorExcelTests
         Assert.Equal("Empresa: 1;2", r("A2"))
     End Sub
 
+    ' The same processor run a second time builds the same company condition.
+    <Fact>
+    Public Sub Execute_RunTwiceWithACompanyList_GivesTheSameFigures()
+        Dim r = Fill(Contab(), "1;2", Sub(e)
+                                          e.Execute()
+                                          File.Delete(e.TargetFileName)
+                                      End Sub, "A1", "saldo(""430"")")
+
+        Assert.Equal("490", r("A1"))
+    End Sub
+
     <Fact>
     Public Sub Execute_ACellNamingNoDepartmentUsesTheProcessorsDepartment()
         Dim r = Fill(Contab(), "1", Sub(e) e.Dpto = 2, "A1", "saldo(""430"")")
@@ -83,8 +97,6 @@ Public Class ProcesadorExcelTests
     ' A balance that the server fails to give is shown as its error, and no report is saved.
     <Fact>
     Public Sub Execute_AServerErrorIsShownAndSavesNoReport()
-        Dialogs.Reset()
-        Dialogs.Answer()
         Assert.ThrowsAny(Of IOException)(Function() Fill(StandIn.NewDatabase("SinProcedimientos"), "1", Nothing, "A1", "saldo(""430"")", "A2", "ejercicio()"))
 
         Assert.False(File.Exists(Path.Combine(folder, "resultado.xlsx")))
