@@ -203,7 +203,7 @@ Public Class ProcesadorExcel
         Dim funcionValue As String
 
 
-        matchFunction = Regex.Match(cellValue, "[a-z].\w+\(*[^)]+\)")
+        matchFunction = Regex.Match(cellValue, "[a-z]\w+\([^)]*\)")
         Do While matchFunction.Success
             funcionName = matchFunction.Value
 
