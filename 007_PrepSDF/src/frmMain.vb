@@ -948,7 +948,7 @@ Public Class frmMain
                 ' terminal starts with every line unprepared.
                 strSql = "SELECT pcl.Codigo, pcl.Num_Linea, pcl.Cod_Articulo, pcl.CualidadX, pcl.CualidadY, pcl.Pedido, pcl.Ubic1, pcl.Ubic2, pcl.Ubic3, pcl.Ubic4, pcl.Ubic5, pc.Cod_Cliente FROM Prefacturas_Clientes pc " & _
                          "INNER JOIN Prefacturas_Clientes_Lineas pcl " & _
-                         "ON pc.Codigo = pcl.Codigo WHERE pc.Pendiente = 1 AND pc.Anulado = 0 AND pcl.Cod_Empresa =" & intEmpresa.ToString & " ORDER BY pcl.Codigo, pcl.Num_Linea"
+                         "ON pc.Codigo = pcl.Codigo AND pc.Cod_Empresa = pcl.Cod_Empresa WHERE pc.Pendiente = 1 AND pc.Anulado = 0 AND pcl.Cod_Empresa =" & intEmpresa.ToString & " ORDER BY pcl.Codigo, pcl.Num_Linea"
 
         End Select
 

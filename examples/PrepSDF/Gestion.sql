@@ -144,7 +144,7 @@ INSERT INTO Traspasos VALUES (1, 2026, 2, 1, 12, '2026-12-03', '2026-12-03 10:00
 GO
 CREATE TABLE Prefacturas_Clientes (Cod_Empresa int, Codigo int, Cod_Cliente int, Pendiente bit, Anulado bit)
 GO
-INSERT INTO Prefacturas_Clientes VALUES (1, 900, 7, 1, 0); INSERT INTO Prefacturas_Clientes VALUES (1, 901, 8, 0, 0)
+INSERT INTO Prefacturas_Clientes VALUES (1, 900, 7, 1, 0); INSERT INTO Prefacturas_Clientes VALUES (1, 901, 8, 0, 0); INSERT INTO Prefacturas_Clientes VALUES (2, 900, 9, 1, 0)
 GO
 CREATE TABLE Prefacturas_Clientes_Lineas (Cod_Empresa int, Codigo int, Num_Linea int, Cod_Articulo int, CualidadX int, CualidadY int, Pedido float,
   Ubic1 varchar(5), Ubic2 varchar(5), Ubic3 varchar(5), Ubic4 varchar(5), Ubic5 varchar(5))
