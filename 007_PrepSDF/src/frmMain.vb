@@ -578,11 +578,10 @@ Public Class frmMain
         Dim conta As Integer = 0
         Dim sr As StreamReader
         Dim line As String = String.Empty
-        ' Every option lists this folder, not only EANChkProv, so a missing "eanchkprov" folder
-        ' under the startup path stops every load with DirectoryNotFoundException. Subfolders are
-        ' returned too, and opening one with StreamReader fails, so the folder must hold only text
-        ' files.
-        Dim carpetaEANChkprov As String() = Directory.GetFileSystemEntries(Path.Combine(Application.StartupPath, "eanchkprov"))
+        ' A missing "eanchkprov" folder under the startup path holds no files, so EANChkProv loads
+        ' empty. Subfolders are returned too, and opening one with StreamReader fails, so the
+        ' folder must hold only text files.
+        Dim carpetaEANChkprov As String() = If(Directory.Exists(Path.Combine(Application.StartupPath, "eanchkprov")), Directory.GetFileSystemEntries(Path.Combine(Application.StartupPath, "eanchkprov")), New String() {})
 
         Select Case opcion
             Case Opciones.Almacen

@@ -90,6 +90,18 @@ Public Class PrepSDFTests
         End Using
     End Sub
 
+    ' Without the folder of provider check files, every table still loads; that one stays empty.
+    <Fact>
+    Public Sub PrepSDF_WithoutTheCheckFilesFolder_LoadsEveryOtherTable()
+        Directory.Delete(Path.Combine(program, "eanchkprov"), True)
+
+        Run("PrepSDF.exe", "emp:1")
+
+        Dim db As String = Path.Combine(data, "AlrivanMST.db3")
+        Assert.Equal("0", Rows(db, "SELECT COUNT(*) FROM EANChkProv"))
+        Assert.Equal("900 1 1001 12 7|900 2 1002 6 7", Rows(db, "SELECT Codigo, Num_Linea, Cod_Articulo, Unidades, Cliente FROM Prefacturas_Clientes"))
+    End Sub
+
     <Fact>
     Public Sub PrepSDF_WritesIntoTheExchangeFolderOfTheMachineIni()
         Dim exchange As String = Path.Combine(program, "intercambio")
