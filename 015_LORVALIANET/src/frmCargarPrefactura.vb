@@ -266,10 +266,10 @@ Public Class frmCargarPrefactura
                 Catch ex As SQLiteException
                     MsgBox(ex.Message, MsgBoxStyle.Critical, "CompararCodigoArticulo")
                 Finally
-                    If Not dtr.IsClosed Then
+                    If dtr IsNot Nothing AndAlso Not dtr.IsClosed Then
                         dtr.Close()
                     End If
-                    dtr.Dispose()
+                    If dtr IsNot Nothing Then dtr.Dispose()
                 End Try
             End If
         End If

@@ -182,6 +182,27 @@ Public Class DeviceTests
         Assert.Equal("1 True|2 True", Rows(master, "SELECT Num_Linea, Preparado FROM Prefacturas_Clientes WHERE Codigo = 901"))
     End Sub
 
+    ' A barcode check that the master data cannot answer shows the database's error, and the
+    ' screen goes on.
+    <Fact>
+    Public Sub Prefactura_ABarcodeCheckThatFailsShowsTheErrorAndGoesOn()
+        Exec(master, "INSERT INTO Prefacturas_Clientes VALUES (901, 1, 1001, 0, 0, 5, '01', '02', '1', '', '', 7, 0)")
+        Dim errors As New List(Of String)
+        Dim thrown As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception.Message)
+        AddHandler Application.ThreadException, thrown
+        Dialogs.Answer(Sub(lines)
+                           DecodeEvent.Scan("01.02.1")
+                           Exec(master, "DROP TABLE Articulos_CBarras")
+                           Keys(lines, "8410000000028", "{Return}")
+                           lines.Close()
+                       End Sub)
+        Keys(Shown(New frmLeerPrefactura), "901", "{Return}", "{F1}")
+        RemoveHandler Application.ThreadException, thrown
+
+        Assert.Empty(errors)
+        Assert.Contains("no such table", Dialogs.Seen(1))
+    End Sub
+
     ' frmBluetooth (opened by no menu): discover the serial devices, pair the printer to COM2,
     ' release it.
     <Fact>
