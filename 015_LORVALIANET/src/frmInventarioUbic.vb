@@ -699,8 +699,8 @@ Public Class frmInventarioUbic
             MsgBox(ex.Message, MsgBoxStyle.Critical, "LorvaLia.NET")
             Exit Sub
         Finally
-            If dtmReader.IsClosed = False Then
-                If dtmReader IsNot Nothing Then dtmReader.Close()
+            If dtmReader IsNot Nothing AndAlso dtmReader.IsClosed = False Then
+                dtmReader.Close()
             End If
             If dtmReader IsNot Nothing Then dtmReader.Dispose()
             dtmCommand.Dispose()
