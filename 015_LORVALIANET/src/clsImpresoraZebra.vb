@@ -233,7 +233,9 @@ Public Class clsImpresoraZebra
                         Cont_Art = 1
                     End If
                 Next
-                If Cont_Art < 11 Then
+                ' Cont_Art is back at 1 when the last label was sent at row 10, or when no
+                ' reference was found; otherwise a label is still open.
+                If Cont_Art > 1 Then
                     ImprimirEtiqueta()
                 End If
                 FinalizarImpresion()

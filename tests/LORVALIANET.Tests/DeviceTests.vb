@@ -142,6 +142,23 @@ Public Class DeviceTests
         Assert.Empty(Dialogs.Seen)
     End Sub
 
+    ' The label of a location's articles (clsImpresoraZebra, called by no screen): a location
+    ' with none prints nothing, one with articles one label of their references.
+    <Fact>
+    Public Sub ArticulosUbicacion_PrintsALabelOnlyForReferences()
+        Dim printed As String = StartPrinter()
+        Dim zebra As New clsImpresoraZebra
+        modMain.OpenDatabase()
+        zebra.UbicacionDestino(1, "09", "09", "9", "", "")
+        zebra.Imp_ArticulosUbicacion()
+        zebra.UbicacionDestino(1, "01", "02", "1", "", "")
+        zebra.Imp_ArticulosUbicacion()
+        WaitFor(Function() File.Exists(printed) AndAlso File.ReadAllText(printed).Contains("LN-1000" & vbLf & "FORM" & vbLf & "PRINT"))
+
+        Assert.StartsWith("! 0 200 200 1231 1" & vbLf, File.ReadAllText(printed))
+        Assert.Equal(2, File.ReadAllText(printed).Split({"PRINT"}, StringSplitOptions.None).Length)
+    End Sub
+
     ' A pro-forma read by its code is prepared line by line in location order: the location and
     ' the article's barcode must match the line's, then the units served are kept and the line
     ' is marked prepared in the master data; F7 prints the label of the line's location, and
