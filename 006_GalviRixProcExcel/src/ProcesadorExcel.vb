@@ -277,7 +277,7 @@ Public Class ProcesadorExcel
             Case "saldoa"
                 Value = GetSaldo(valueCuenta, CType(_ejercicio - 1, Int16), 0, mesInicio, mesFinal, dpto) _
                             .ToString().Replace(",", ".")
-            Case "saldoEj"
+            Case "saldoej"
                 Value = GetSaldo(valueCuenta, CType(_ejercicio - 1, Int16), 0, mesInicio, mesFinal, dpto) _
                             .ToString().Replace(",", ".")
             Case "debe", "debem"

@@ -57,7 +57,7 @@ Public Class ProcesadorExcelTests
                      "A5", "haber(""430"")", "A6", "haberm(""431"",1,1)", "A7", "debea(""430"")", "A8", "habera(""430"")",
                      "A9", "apertura(""430"")", "A10", "aperturaa(""430"")", "A11", "ejercicio()", "A12", "empresa()",
                      "A13", "desde()", "A14", "hasta()", "A15", "_saldo(""430"")-saldo(""431"")", "A16", "_si(saldo(""430"")>100,1,0)",
-                     "A17", "Texto libre", "A18", "otra(""430"")", "A19", "saldo(""430"",1,12,2)", "A20", "Total saldo(""430"")")
+                     "A17", "Texto libre", "A18", "otra(""430"")", "A19", "saldo(""430"",1,12,2)", "A20", "Total saldo(""430"")", "A21", "saldoEj(""430"")")
 
         Assert.Equal("450 400 500 300 50 75.5 500 100 1000 10", String.Join(" ", {"A1", "A2", "A3", "A4", "A5", "A6", "A7", "A8", "A9", "A10"}.Select(Function(a) r(a))))
         Assert.Equal("2026|Empresa: 1 - Acme|Desde: Enero|Hasta: Diciembre", String.Join("|", r("A11"), r("A12"), r("A13"), r("A14")))
@@ -68,6 +68,8 @@ Public Class ProcesadorExcelTests
         Assert.Equal("300", r("A19"))
         ' A label before a placeholder stays, in lower case.
         Assert.Equal("total 450", r("A20"))
+        ' saldoEj is the previous year's balance, as saldoa.
+        Assert.Equal("400", r("A21"))
     End Sub
 
     <Fact>
