@@ -85,6 +85,8 @@ Public Class StartTests
         Exec(Path.Combine(root, "Alrivan", "AlrivanMST.db3"), "UPDATE Empresas_Parametros SET ValorDefecto = '1' WHERE Prm_Nombre = 'Cap_OpcionesOcultar'")
 
         Dim program As Process = Start()
+        ' The menu's buttons are named a moment after its window is.
+        WaitForWindow(program, "1. INVENTARIO")
         Dim names As String() = WaitForWindow(program, "frmMenu")
 
         Assert.Contains("1. INVENTARIO", names)
