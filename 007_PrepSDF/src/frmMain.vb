@@ -581,7 +581,8 @@ Public Class frmMain
         ' A missing "eanchkprov" folder under the startup path holds no files, so EANChkProv loads
         ' empty. Subfolders are returned too, and opening one with StreamReader fails, so the
         ' folder must hold only text files.
-        Dim carpetaEANChkprov As String() = If(Directory.Exists(Path.Combine(Application.StartupPath, "eanchkprov")), Directory.GetFileSystemEntries(Path.Combine(Application.StartupPath, "eanchkprov")), New String() {})
+        Dim rutaEANChkprov As String = Path.Combine(Application.StartupPath, "eanchkprov")
+        Dim carpetaEANChkprov As String() = If(Directory.Exists(rutaEANChkprov), Directory.GetFileSystemEntries(rutaEANChkprov), New String() {})
 
         Select Case opcion
             Case Opciones.Almacen
